@@ -191,24 +191,24 @@ Public Class Form43
             ' Þ and Ý only switch hantei on and off and draw nothing. hantei affects only fraction
             ' denominators, which drop 4 px while it is True. It stays set for the rest of the
             ' call, across later fractions.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 hantei = True
             Else
-                If Left(st, 1) = "Ý" Then
+                If Strings.Left(st, 1) = "Ý" Then
                     hantei = False
                 Else
                     ' Lower-case letters use fonttype3, an italic Times New Roman, and sit 4 px
                     ' higher than other text. m and w advance 22 px, all others 15.
-                    If Left(st, 1) >= "a" And Left(st, i) < "{" Then
-                        g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + px, yy - 6 + 2)
-                        If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
+                        g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + px, yy - 6 + 2)
+                        If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             px += 22
                         Else
                             px += 15
                         End If
                         sj1 += 1
                     Else
-                        If Left(st, 1) = "~" Then
+                        If Strings.Left(st, 1) = "~" Then
                             g.DrawString("3", fonttype2, Brushes.Black, xx + px + 3, yy)
                             px += 12
                             sj1 += 1
@@ -218,14 +218,14 @@ Public Class Form43
                             ' scratch image is filled white and pasted opaquely, so the whole
                             ' 50x200 area is blanked. Anything meant to show there must be drawn
                             ' afterwards.
-                            If Left(st, 1) = "Í" Then   '(
+                            If Strings.Left(st, 1) = "Í" Then   '(
                                 g44.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                 g44.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                                 g.DrawImage(img44, xx + px + 5, yy - 12, 50, 200)
                                 px += 11
                                 sj1 += 1
                             Else
-                                If Left(st, 1) = "Ì" Then   ')
+                                If Strings.Left(st, 1) = "Ì" Then   ')
                                     g44.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                     g44.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                                     g.DrawImage(img44, xx + px + 3, yy - 12, 50, 200)
@@ -234,14 +234,14 @@ Public Class Form43
                                     px += 14 - 5 + 3
                                     sj1 += 1
                                 Else
-                                    If Left(st, 1) = "Ú" Then   '{
+                                    If Strings.Left(st, 1) = "Ú" Then   '{
                                         g44.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                         g44.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                                         g.DrawImage(img44, xx + px + 5, yy - 12, 50, 200)
                                         px += 11
                                         sj1 += 1
                                     Else
-                                        If Left(st, 1) = "Ù" Then   '}
+                                        If Strings.Left(st, 1) = "Ù" Then   '}
                                             g44.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                             g44.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                                             g.DrawImage(img44, xx + px + 3, yy - 12, 50, 200)
@@ -254,14 +254,14 @@ Public Class Form43
                                             ' + 24 = 56 px and the line covers the final 32 px. A
                                             ' closing & must follow; without it IndexOf gives -1
                                             ' and Left throws.
-                                            If Left(st, 1) = "&" Then
+                                            If Strings.Left(st, 1) = "&" Then
                                                 ' These three spaces and the str.Length + 2 spaces
                                                 ' appended below replace the characters consumed
                                                 ' here, so the fixed number of passes still finds
                                                 ' characters to remove.
                                                 st = st.Remove(0, 1) & "   "
                                                 x = st.IndexOf("&")
-                                                str = Left(st, x)
+                                                str = Strings.Left(st, x)
                                                 stra = ""
                                                 For j As Integer = 1 To str.Length + 2
                                                     stra &= " "
@@ -276,10 +276,10 @@ Public Class Form43
                                                 ' @text@ draws the text at normal size and position,
                                                 ' advancing 16 px per character. The closing @ is
                                                 ' required, as for &.
-                                                If Left(st, 1) = "@" Then   '何乗
+                                                If Strings.Left(st, 1) = "@" Then   '何乗
                                                     st = st.Remove(0, 1) & "   "
                                                     x = st.IndexOf("@")
-                                                    str = Left(st, x)
+                                                    str = Strings.Left(st, x)
                                                     stra = ""
                                                     For j As Integer = 1 To str.Length + 2
                                                         stra &= " "
@@ -293,10 +293,10 @@ Public Class Form43
                                                     ' Sweeping 170 degrees from 185 makes it the upper
                                                     ' half of the ellipse. The closing ¢ is required, as
                                                     ' for &.
-                                                    If Left(st, 1) = "¢" Then   'なく
+                                                    If Strings.Left(st, 1) = "¢" Then   'なく
                                                         st = st.Remove(0, 1) & "   "
                                                         x = st.IndexOf("¢")
-                                                        str = Left(st, x)
+                                                        str = Strings.Left(st, x)
                                                         stra = ""
                                                         For j As Integer = 1 To str.Length + 2
                                                             stra &= " "
@@ -309,7 +309,7 @@ Public Class Form43
                                                     Else
                                                         ' Æ builds ± from a + raised 2 px and a - lowered 8
                                                         ' px at the same x.
-                                                        If Left(st, 1) = "Æ" Then   '+-
+                                                        If Strings.Left(st, 1) = "Æ" Then   '+-
                                                             g.DrawString("+", fonttype1, Brushes.Black, xx + px + 3, yy - 2)
                                                             g.DrawString("-", fonttype1, Brushes.Black, xx + px + 3, yy + 8)
                                                             px += 17
@@ -318,17 +318,17 @@ Public Class Form43
                                                             ' ^ and ~ draw a small 2 or 3 in fonttype2 on the
                                                             ' text line. Ò and Ó draw the same digits 12 px
                                                             ' higher.
-                                                            If Left(st, 1) = "^" Then   'OK2乗わかりづらい
+                                                            If Strings.Left(st, 1) = "^" Then   'OK2乗わかりづらい
                                                                 g.DrawString("2", fonttype2, Brushes.Black, xx + px + 3, yy)
                                                                 px += 12
                                                                 sj1 += 1
                                                             Else
-                                                                If Left(st, 1) = "Ò" Then   '上に2乗
+                                                                If Strings.Left(st, 1) = "Ò" Then   '上に2乗
                                                                     g.DrawString("2", fonttype2, Brushes.Black, xx + px + 3, yy - 12)
                                                                     px += 12
                                                                     sj1 += 1
                                                                 Else
-                                                                    If Left(st, 1) = "Ó" Then   '上に3乗
+                                                                    If Strings.Left(st, 1) = "Ó" Then   '上に3乗
                                                                         g.DrawString("3", fonttype2, Brushes.Black, xx + px + 3, yy - 12)
                                                                         px += 12
                                                                         sj1 += 1
@@ -339,17 +339,17 @@ Public Class Form43
                                                                         ' prints just 0, and a denominator of "1" prints the
                                                                         ' numerator inline; otherwise the two parts are
                                                                         ' stacked.
-                                                                        If Left(st, 1) = "#" Then   '分数
+                                                                        If Strings.Left(st, 1) = "#" Then   '分数
                                                                             ' The spaces appended here and below keep st long
                                                                             ' enough for the remaining passes once the
                                                                             ' numerator, slash and denominator have been
                                                                             ' removed.
                                                                             st = st.Remove(0, 1) & "  "
                                                                             x = st.IndexOf("/")
-                                                                            hi = Left(st, x)
+                                                                            hi = Strings.Left(st, x)
                                                                             st = st.Remove(0, x + 1) & "                   　  "
                                                                             x = st.IndexOf("#")
-                                                                            mi = Left(st, x)
+                                                                            mi = Strings.Left(st, x)
                                                                             st = st.Remove(0, x) & "                    　 "
                                                                             px += 2
                                                                             If hi = "0" Then
@@ -557,17 +557,17 @@ Public Class Form43
                                                                                 End If
                                                                             End If
                                                                         Else
-                                                                            g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + px, yy)
+                                                                            g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + px, yy)
                                                                             ' A length equal to LenB means a single-byte
                                                                             ' Shift_JIS character, which advances 14 px and
                                                                             ' counts one unit. Anything else is full-width: 28
                                                                             ' px and two units, except ° which advances only 12
                                                                             ' px but still counts two.
-                                                                            If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                            If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                                                                                 px += 14
                                                                                 sj1 += 1
                                                                             Else
-                                                                                If Left(st, 1) = "°" Then
+                                                                                If Strings.Left(st, 1) = "°" Then
                                                                                     px += 12
                                                                                 Else
                                                                                     px += 28
@@ -633,52 +633,52 @@ Public Class Form43
         Dim sj1 As Integer = 0
         For i As Integer = 1 To st.Length
 
-            If Left(st, 1) >= "a" And Left(st, i) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + px, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + px, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     px += 22
                 Else
                     px += 15
                 End If
                 sj1 += 1
             Else
-                If Left(st, 1) = "~" Then
+                If Strings.Left(st, 1) = "~" Then
                     g3.DrawString("3", fonttype2, Brushes.Black, xx + px + 3, yy)
                     px += 12
                     sj1 += 1
                 Else
-                    If Left(st, 1) = "Í" Then   '(
+                    If Strings.Left(st, 1) = "Í" Then   '(
                         g44.FillRectangle(Brushes.White, 0, 0, 50, 100)
                         g44.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                         g3.DrawImage(img44, xx + px + 5, yy - 12, 50, 200)
                         px += 11
                         sj1 += 1
                     Else
-                        If Left(st, 1) = "Ì" Then   ')
+                        If Strings.Left(st, 1) = "Ì" Then   ')
                             g44.FillRectangle(Brushes.White, 0, 0, 50, 100)
                             g44.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                             g3.DrawImage(img44, xx + px + 3, yy - 12, 50, 200)
                             px += 14 - 5 + 3
                             sj1 += 1
                         Else
-                            If Left(st, 1) = "Ú" Then   '{
+                            If Strings.Left(st, 1) = "Ú" Then   '{
                                 g44.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                 g44.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                                 g3.DrawImage(img44, xx + px + 5, yy - 12, 50, 200)
                                 px += 11
                                 sj1 += 1
                             Else
-                                If Left(st, 1) = "Ù" Then   '}
+                                If Strings.Left(st, 1) = "Ù" Then   '}
                                     g44.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                     g44.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                                     g3.DrawImage(img44, xx + px + 3, yy - 12, 50, 200)
                                     px += 14 - 5 + 3
                                     sj1 += 1
                                 Else
-                                    If Left(st, 1) = "&" Then
+                                    If Strings.Left(st, 1) = "&" Then
                                         st = st.Remove(0, 1) & "   "
                                         x = st.IndexOf("&")
-                                        str = Left(st, x)
+                                        str = Strings.Left(st, x)
                                         stra = ""
                                         For j As Integer = 1 To str.Length + 2
                                             stra &= " "
@@ -690,10 +690,10 @@ Public Class Form43
                                         sj1 += str.Length + 1
                                         g3.DrawLine(pen1b, xx + px - str.Length * 16, yy + 1, xx + px, yy + 1)
                                     Else
-                                        If Left(st, 1) = "@" Then   '何乗
+                                        If Strings.Left(st, 1) = "@" Then   '何乗
                                             st = st.Remove(0, 1) & "   "
                                             x = st.IndexOf("@")
-                                            str = Left(st, x)
+                                            str = Strings.Left(st, x)
                                             stra = ""
                                             For j As Integer = 1 To str.Length + 2
                                                 stra &= " "
@@ -703,10 +703,10 @@ Public Class Form43
                                             px += str.Length * 16
                                             sj1 += str.Length
                                         Else
-                                            If Left(st, 1) = "¢" Then   'なく
+                                            If Strings.Left(st, 1) = "¢" Then   'なく
                                                 st = st.Remove(0, 1) & "   "
                                                 x = st.IndexOf("¢")
-                                                str = Left(st, x)
+                                                str = Strings.Left(st, x)
                                                 stra = ""
                                                 For j As Integer = 1 To str.Length + 2
                                                     stra &= " "
@@ -717,34 +717,34 @@ Public Class Form43
                                                 sj1 += str.Length
                                                 g3.DrawArc(pen1b, px - str.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                                             Else
-                                                If Left(st, 1) = "Æ" Then   '+-
+                                                If Strings.Left(st, 1) = "Æ" Then   '+-
                                                     g3.DrawString("+", fonttype1, Brushes.Black, xx + px + 3, yy - 2)
                                                     g3.DrawString("-", fonttype1, Brushes.Black, xx + px + 3, yy + 8)
                                                     px += 17
                                                     sj1 += 1
                                                 Else
-                                                    If Left(st, 1) = "^" Then   'OK2乗わかりづらい
+                                                    If Strings.Left(st, 1) = "^" Then   'OK2乗わかりづらい
                                                         g3.DrawString("2", fonttype2, Brushes.Black, xx + px + 3, yy)
                                                         px += 12
                                                         sj1 += 1
                                                     Else
-                                                        If Left(st, 1) = "Ò" Then   '上に2乗
+                                                        If Strings.Left(st, 1) = "Ò" Then   '上に2乗
                                                             g3.DrawString("2", fonttype2, Brushes.Black, xx + px + 3, yy - 12)
                                                             px += 12
                                                             sj1 += 1
                                                         Else
-                                                            If Left(st, 1) = "Ó" Then   '上に3乗
+                                                            If Strings.Left(st, 1) = "Ó" Then   '上に3乗
                                                                 g3.DrawString("3", fonttype2, Brushes.Black, xx + px + 3, yy - 12)
                                                                 px += 12
                                                                 sj1 += 1
                                                             Else
-                                                                If Left(st, 1) = "#" Then   '分数
+                                                                If Strings.Left(st, 1) = "#" Then   '分数
                                                                     st = st.Remove(0, 1) & "  "
                                                                     x = st.IndexOf("/")
-                                                                    hi = Left(st, x)
+                                                                    hi = Strings.Left(st, x)
                                                                     st = st.Remove(0, x + 1) & "                   　  "
                                                                     x = st.IndexOf("#")
-                                                                    mi = Left(st, x)
+                                                                    mi = Strings.Left(st, x)
                                                                     st = st.Remove(0, x) & "                    　 "
                                                                     px += 2
                                                                     If hi = "0" Then
@@ -883,12 +883,12 @@ Public Class Form43
                                                                         End If
                                                                     End If
                                                                 Else
-                                                                    g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + px, yy)
-                                                                    If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                    g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + px, yy)
+                                                                    If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                                                                         px += 14
                                                                         sj1 += 1
                                                                     Else
-                                                                        If Left(st, 1) = "°" Then
+                                                                        If Strings.Left(st, 1) = "°" Then
                                                                             px += 12
                                                                         Else
                                                                             px += 28

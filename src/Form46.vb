@@ -33,7 +33,7 @@ Public Class Form46
     Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
     Dim fntc As New Font("Times New Roman", 26)
     Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
-    Dim fntccb As New Font("Times New Roman", 22, FontStyle.Bold + FontStyle.Italic)
+    Dim fntccb As New Font("Times New Roman", 22, FontStyle.Bold Or FontStyle.Italic)
     Dim fntg As New Font("ＭＳ 明朝", 16)
     Dim fntgi As New Font("ＭＳ 明朝", 16, FontStyle.Italic)
     Dim fntge As New Font("Times New Roman", 16, FontStyle.Italic)
@@ -181,28 +181,28 @@ Public Class Form46
         For i = 1 To st.Length
             ' Þ and Ý only switch fp, which lowers the denominator characters drawn after a ß or á
             ' marker. They draw nothing and do not advance lt.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 fp = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Strings.Left(st, 1) = "Ý" Then
                 fp = False
-            ElseIf (Left(st, 1) >= "a" And Left(st, i) < "{") Then
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + lt, yy - 6 + 2)
+            ElseIf (Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{") Then
+                g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + lt, yy - 6 + 2)
                 ' m and w are wider in the italic font and get 22 px instead of 15.
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     lt += 22
                 Else
                     lt = lt + 15
                 End If
                 c = c + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + lt + 3, yy)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g.DrawString("4", fonttype2, Brushes.Black, xx + lt + 3, yy)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "Í" Then   '(
+            ElseIf Strings.Left(st, 1) = "Í" Then   '(
                 gys.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gys.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 ' The bitmap is opaque white and blanks 50x200 px from this point. Only text drawn
@@ -210,31 +210,31 @@ Public Class Form46
                 g.DrawImage(imgys, xx + lt + 5, yy - 12, 50, 200)
                 lt += 11
                 c = c + 1
-            ElseIf Left(st, 1) = "Ì" Then   ')
+            ElseIf Strings.Left(st, 1) = "Ì" Then   ')
                 gys.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gys.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(imgys, xx + lt + 3, yy - 12, 50, 200)
                 lt += 14 - 5 + 3
                 c = c + 1
-            ElseIf Left(st, 1) = "Ú" Then   '{
+            ElseIf Strings.Left(st, 1) = "Ú" Then   '{
                 gys.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gys.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(imgys, xx + lt + 5, yy - 12, 50, 200)
                 lt += 11
                 c = c + 1
-            ElseIf Left(st, 1) = "Ù" Then   '}
+            ElseIf Strings.Left(st, 1) = "Ù" Then   '}
                 gys.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gys.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(imgys, xx + lt + 3, yy - 12, 50, 200)
                 lt += 14 - 5 + 3
                 c = c + 1
-            ElseIf Left(st, 1) = "&" Then      ''開平
+            ElseIf Strings.Left(st, 1) = "&" Then      ''開平
                 st = st.Remove(0, 1)
                 st = st & "   "
                 ' If there is no closing marker, IndexOf gives -1 and Left throws. Every opening
                 ' &, @, ¢ or # needs its closing partner later in st.
                 a = st.IndexOf("&")
-                ss1 = Left(st, a)
+                ss1 = Strings.Left(st, a)
                 ss2 = ""
                 For m = 1 To ss1.Length + 2
                     ss2 = ss2 & " "
@@ -246,11 +246,11 @@ Public Class Form46
                 lt = lt + ss1.Length * 16 + 24
                 c = c + ss1.Length + 1
                 g.DrawLine(pen1b, xx + lt - (ss1.Length * 16), yy + 1, xx + lt, yy + 1)
-            ElseIf Left(st, 1) = "@" Then      ''開立
+            ElseIf Strings.Left(st, 1) = "@" Then      ''開立
                 st = st.Remove(0, 1)
                 st = st & "   "
                 a = st.IndexOf("@")
-                ss1 = Left(st, a)
+                ss1 = Strings.Left(st, a)
                 ss2 = ""
                 For m = 1 To ss1.Length + 2
                     ss2 = ss2 & " "
@@ -260,11 +260,11 @@ Public Class Form46
                 g.DrawString(ss1, fonttype1, Brushes.Black, xx + lt + 3, yy)
                 lt = lt + ss1.Length * 16
                 c = c + ss1.Length
-            ElseIf Left(st, 1) = "¢" Then      ''無限小数
+            ElseIf Strings.Left(st, 1) = "¢" Then      ''無限小数
                 st = st.Remove(0, 1)
                 st = st & "   "
                 a = st.IndexOf("¢")
-                ss1 = Left(st, a)
+                ss1 = Strings.Left(st, a)
                 ss2 = ""
                 For m = 1 To ss1.Length + 2
                     ss2 = ss2 & " "
@@ -277,32 +277,32 @@ Public Class Form46
                 ' The arc sweeps from 185° through 270°, the upper half of a 24x10 ellipse, so it
                 ' sits as a cap over the digits.
                 g.DrawArc(pen1b, lt - (ss1.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then      ''+-
+            ElseIf Strings.Left(st, 1) = "Æ" Then      ''+-
                 g.DrawString("+", fonttype1, Brushes.Black, xx + lt + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + lt + 3, yy + 8)
                 lt = lt + 17
                 c = c + 1
-            ElseIf Left(st, 1) = "^" Then     ''2乗
+            ElseIf Strings.Left(st, 1) = "^" Then     ''2乗
                 g.DrawString("2", fonttype2, Brushes.Black, xx + lt + 3, yy)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "Ò" Then     ''2乗
+            ElseIf Strings.Left(st, 1) = "Ò" Then     ''2乗
                 g.DrawString("2", fonttype2, Brushes.Black, xx + lt + 3, yy - 12)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "Ó" Then     ''3乗
+            ElseIf Strings.Left(st, 1) = "Ó" Then     ''3乗
                 g.DrawString("3", fonttype2, Brushes.Black, xx + lt + 3, yy - 12)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "#" Then       ''仮分数
+            ElseIf Strings.Left(st, 1) = "#" Then       ''仮分数
                 st = st.Remove(0, 1)
                 st = st & "  "
                 a = st.IndexOf("/")                   '分子
-                ss1 = Left(st, a)
+                ss1 = Strings.Left(st, a)
                 st = st.Remove(0, a + 1)
                 st = st & "                   " & "　  "
                 a = st.IndexOf("#")                  '分母
-                ss2 = Left(st, a)
+                ss2 = Strings.Left(st, a)
                 st = st.Remove(0, a)
                 st = st & "                    " & "　 "
                 lt += 2
@@ -468,15 +468,15 @@ Public Class Form46
                     c = c + ss1.ToString.Length + 1
                 End If
             Else
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + lt, yy)
+                g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + lt, yy)
                 ' A space takes 14 px and counts as one unit. A double-byte character takes 28 px
                 ' and counts as two.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     lt = lt + 14
                     c = c + 1
                 Else
                     ' ° is double-byte in Shift_JIS but narrow, so it advances only 12 px.
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         lt = lt + 12
                     Else
                         lt = lt + 28
@@ -518,51 +518,51 @@ Public Class Form46
         lt = 0
         c = 0
         For i = 1 To st.Length
-            If (Left(st, 1) >= "a" And Left(st, i) <= "z") Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + lt, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If (Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z") Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + lt, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     lt += 22
                 Else
                     lt = lt + 15
                 End If
                 c = c + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + lt + 3, yy)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g3.DrawString("4", fonttype2, Brushes.Black, xx + lt + 3, yy)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "Í" Then   '(
+            ElseIf Strings.Left(st, 1) = "Í" Then   '(
                 gys.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gys.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(imgys, xx + lt + 5, yy - 12, 50, 200)
                 lt += 11
                 c = c + 1
-            ElseIf Left(st, 1) = "Ì" Then   ')
+            ElseIf Strings.Left(st, 1) = "Ì" Then   ')
                 gys.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gys.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(imgys, xx + lt + 3, yy - 12, 50, 200)
                 lt += 14 - 5 + 3
                 c = c + 1
-            ElseIf Left(st, 1) = "Ú" Then   '{
+            ElseIf Strings.Left(st, 1) = "Ú" Then   '{
                 gys.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gys.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(imgys, xx + lt + 5, yy - 12, 50, 200)
                 lt += 11
                 c = c + 1
-            ElseIf Left(st, 1) = "Ù" Then   '}
+            ElseIf Strings.Left(st, 1) = "Ù" Then   '}
                 gys.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gys.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(imgys, xx + lt + 3, yy - 12, 50, 200)
                 lt += 14 - 5 + 3
                 c = c + 1
-            ElseIf Left(st, 1) = "&" Then      ''開平
+            ElseIf Strings.Left(st, 1) = "&" Then      ''開平
                 st = st.Remove(0, 1)
                 st = st & "   "
                 a = st.IndexOf("&")
-                ss1 = Left(st, a)
+                ss1 = Strings.Left(st, a)
                 ss2 = ""
                 For m = 1 To ss1.Length + 2
                     ss2 = ss2 & " "
@@ -574,11 +574,11 @@ Public Class Form46
                 lt = lt + ss1.Length * 16 + 24
                 c = c + ss1.Length + 1
                 g3.DrawLine(pen1b, xx + lt - (ss1.Length * 16), yy + 1, xx + lt, yy + 1)
-            ElseIf Left(st, 1) = "@" Then      ''開立
+            ElseIf Strings.Left(st, 1) = "@" Then      ''開立
                 st = st.Remove(0, 1)
                 st = st & "   "
                 a = st.IndexOf("@")
-                ss1 = Left(st, a)
+                ss1 = Strings.Left(st, a)
                 ss2 = ""
                 For m = 1 To ss1.Length + 2
                     ss2 = ss2 & " "
@@ -588,11 +588,11 @@ Public Class Form46
                 g3.DrawString(ss1, fonttype1, Brushes.Black, xx + lt + 3, yy)
                 lt = lt + ss1.Length * 16
                 c = c + ss1.Length
-            ElseIf Left(st, 1) = "¢" Then      ''無限小数
+            ElseIf Strings.Left(st, 1) = "¢" Then      ''無限小数
                 st = st.Remove(0, 1)
                 st = st & "   "
                 a = st.IndexOf("¢")
-                ss1 = Left(st, a)
+                ss1 = Strings.Left(st, a)
                 ss2 = ""
                 For m = 1 To ss1.Length + 2
                     ss2 = ss2 & " "
@@ -603,32 +603,32 @@ Public Class Form46
                 lt = lt + ss1.Length * 16
                 c = c + ss1.Length
                 g3.DrawArc(pen1b, lt - (ss1.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then      ''+-
+            ElseIf Strings.Left(st, 1) = "Æ" Then      ''+-
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + lt + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + lt + 3, yy + 8)
                 lt = lt + 17
                 c = c + 1
-            ElseIf Left(st, 1) = "^" Then     ''2乗
+            ElseIf Strings.Left(st, 1) = "^" Then     ''2乗
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + lt + 3, yy)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "Ò" Then     ''2乗
+            ElseIf Strings.Left(st, 1) = "Ò" Then     ''2乗
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + lt + 3, yy - 12)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "Ó" Then     ''3乗
+            ElseIf Strings.Left(st, 1) = "Ó" Then     ''3乗
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + lt + 3, yy - 12)
                 lt += 12
                 c = c + 1
-            ElseIf Left(st, 1) = "#" Then       ''仮分数
+            ElseIf Strings.Left(st, 1) = "#" Then       ''仮分数
                 st = st.Remove(0, 1)
                 st = st & "  "
                 a = st.IndexOf("/")                   '分子
-                ss1 = Left(st, a)                   '分子
+                ss1 = Strings.Left(st, a)                   '分子
                 st = st.Remove(0, a + 1)
                 st = st & "                   " & "　  "
                 a = st.IndexOf("#")                  '分母
-                ss2 = Left(st, a)                   '分母
+                ss2 = Strings.Left(st, a)                   '分母
                 st = st.Remove(0, a)
                 st = st & "                    " & "　 "
                 lt += 2
@@ -743,12 +743,12 @@ Public Class Form46
                     c = c + ss1.ToString.Length + 1
                 End If
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + lt, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + lt, yy)
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     lt = lt + 14
                     c = c + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         lt = lt + 12
                     Else
                         lt = lt + 28

@@ -28,7 +28,7 @@ Public Class Form6
     Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
     Dim fntc As New Font("Times New Roman", 26)
     Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
-    Dim fntccb As New Font("Times New Roman", 22, FontStyle.Bold + FontStyle.Italic)
+    Dim fntccb As New Font("Times New Roman", 22, FontStyle.Bold Or FontStyle.Italic)
     Dim fntg As New Font("ＭＳ 明朝", 16)
     Dim fntgi As New Font("ＭＳ 明朝", 16, FontStyle.Italic)
     Dim fntge As New Font("Times New Roman", 16, FontStyle.Italic)
@@ -201,18 +201,18 @@ Public Class Form6
             ' Þ and Ý switch naka on and off. naka only lowers later denominator glyphs of a
             ' stacked fraction by 4 px (yy - 8 instead of yy - 12). These markers take a pass but
             ' add no width.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 naka = True
             Else
-                If Left(st, 1) = "Ý" Then
+                If Strings.Left(st, 1) = "Ý" Then
                     naka = False
                 Else
 
                     ' Lowercase letters are drawn in fonttype3, the italic Times set, raised 4 px.
                     ' Each is 15 px wide (m and w are 22 px) and counts one half-width unit.
-                    If Left(st, 1) >= "a" And Left(st, j) < "{" Then
-                        g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + ww, yy - 6 + 2)
-                        If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(st, 1) >= "a" And Strings.Left(st, j) < "{" Then
+                        g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + ww, yy - 6 + 2)
+                        If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             ww = ww + 15 + 7
                         Else
                             ww = ww + 15
@@ -221,17 +221,17 @@ Public Class Form6
                     Else
                         ' ~, ¡ and ^ draw a small 3, 4 or 2 in fonttype2 on the text line itself.
                         ' Ò and Ó draw 2 and 3 raised by 12 px. All of these are 12 px wide.
-                        If Left(st, 1) = "~" Then
+                        If Strings.Left(st, 1) = "~" Then
                             g.DrawString("3", fonttype2, Brushes.Black, xx + ww + 3, yy)
                             ww = ww + 12
                             gyousu = gyousu + 1
                         Else
-                            If Left(st, 1) = "¡" Then
+                            If Strings.Left(st, 1) = "¡" Then
                                 g.DrawString("4", fonttype2, Brushes.Black, xx + ww + 3, yy)
                                 ww = ww + 12
                                 gyousu = gyousu + 1
                             Else
-                                If Left(st, 1) = "Í" Then
+                                If Strings.Left(st, 1) = "Í" Then
                                     ' The bracket is rendered into the 50 x 100 scratch bitmap and
                                     ' stretched to 50 x 200, doubling its height so it can span a
                                     ' stacked fraction. The scratch is opaque white, so the whole
@@ -244,7 +244,7 @@ Public Class Form6
                                     ww = ww + 11
                                     gyousu = gyousu + 1
                                 Else
-                                    If Left(st, 1) = "Ì" Then
+                                    If Strings.Left(st, 1) = "Ì" Then
                                         gimg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                         gimg.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                                         g.DrawImage(img, xx + ww + 3, yy - 12, 50, 200)
@@ -254,14 +254,14 @@ Public Class Form6
                                         gyousu = gyousu + 1
                                     Else
 
-                                        If Left(st, 1) = "Ú" Then
+                                        If Strings.Left(st, 1) = "Ú" Then
                                             gimg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                             gimg.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                                             g.DrawImage(img, xx + ww + 5, yy - 12, 50, 200)
                                             ww = ww + 11
                                             gyousu = gyousu + 1
                                         Else
-                                            If Left(st, 1) = "Ù" Then
+                                            If Strings.Left(st, 1) = "Ù" Then
                                                 gimg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                                 gimg.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                                                 g.DrawImage(img, xx + ww + 3, yy - 12, 50, 200)
@@ -275,10 +275,10 @@ Public Class Form6
                                                 ' "12" advances 56 px with a 32 px bar. If the
                                                 ' closing & is missing, IndexOf returns -1 and Left
                                                 ' throws.
-                                                If Left(st, 1) = "&" Then  'wurudasi
+                                                If Strings.Left(st, 1) = "&" Then  'wurudasi
                                                     st = st.Remove(0, 1) + "   "
                                                     type = st.IndexOf("&")
-                                                    stdom1 = Left(st, type)
+                                                    stdom1 = Strings.Left(st, type)
                                                     stdom2 = ""
                                                     For k = 1 To stdom1.Length + 2
                                                         stdom2 = stdom2 + " "
@@ -298,11 +298,11 @@ Public Class Form6
                                                 Else
                                                     ' @body@ is laid out at the same 16 px per
                                                     ' character, but with no root sign or bar.
-                                                    If Left(st, 1) = "@" Then  '根号の文で外す ++
+                                                    If Strings.Left(st, 1) = "@" Then  '根号の文で外す ++
                                                         st = st.Remove(0, 1) + "   "
 
                                                         type = st.IndexOf("@")
-                                                        stdom1 = Left(st, type)
+                                                        stdom1 = Strings.Left(st, type)
                                                         stdom2 = ""
                                                         For k = 1 To stdom1.Length + 2
                                                             stdom2 = stdom2 + " "
@@ -315,11 +315,11 @@ Public Class Form6
                                                     Else
                                                         ' ¢body¢ is laid out like @body@ and then adds a
                                                         ' small arc.
-                                                        If Left(st, 1) = "¢" Then  '根号だけ   g =　＋次の√を外す++
+                                                        If Strings.Left(st, 1) = "¢" Then  '根号だけ   g =　＋次の√を外す++
                                                             st = st.Remove(0, 1) + "   "
 
                                                             type = st.IndexOf("¢")
-                                                            stdom1 = Left(st, type)
+                                                            stdom1 = Strings.Left(st, type)
                                                             stdom2 = ""
                                                             For k = 1 To stdom1.Length + 2
                                                                 stdom2 = stdom2 + " "
@@ -333,24 +333,24 @@ Public Class Form6
                                                         Else
 
                                                             ' Æ stacks + above - in one 17 px cell.
-                                                            If Left(st, 1) = "Æ" Then  'いれかえる場合
+                                                            If Strings.Left(st, 1) = "Æ" Then  'いれかえる場合
                                                                 g.DrawString("+", fonttype1, Brushes.Black, xx + ww + 3, yy - 2)
                                                                 g.DrawString("-", fonttype1, Brushes.Black, xx + ww + 3, yy + 8)
                                                                 ww = ww + 17
                                                                 gyousu = gyousu + 1
                                                             Else
 
-                                                                If Left(st, 1) = "^" Then
+                                                                If Strings.Left(st, 1) = "^" Then
                                                                     g.DrawString("2", fonttype2, Brushes.Black, xx + ww + 3, yy)
                                                                     ww = ww + 12
                                                                     gyousu = gyousu + 1
                                                                 Else
-                                                                    If Left(st, 1) = "Ò" Then  '2字 上つき
+                                                                    If Strings.Left(st, 1) = "Ò" Then  '2字 上つき
                                                                         g.DrawString("2", fonttype2, Brushes.Black, xx + ww + 3, yy - 12)
                                                                         ww = ww + 12
                                                                         gyousu = gyousu + 1
                                                                     Else
-                                                                        If Left(st, 1) = "Ó" Then  '3字    ３ 上つき
+                                                                        If Strings.Left(st, 1) = "Ó" Then  '3字    ３ 上つき
                                                                             g.DrawString("3", fonttype2, Brushes.Black, xx + ww + 3, yy - 12)
                                                                             ww = ww + 12
                                                                             gyousu = gyousu + 1
@@ -362,16 +362,16 @@ Public Class Form6
                                                                             ' closing #, which 609 removes. Both the / and the
                                                                             ' closing # must be present, otherwise IndexOf gives
                                                                             ' -1 and Left throws.
-                                                                            If Left(st, 1) = "#" Then 'tebiki
+                                                                            If Strings.Left(st, 1) = "#" Then 'tebiki
                                                                                 st = st.Remove(0, 1) + "  "
                                                                                 type = st.IndexOf("/")
-                                                                                st1 = Left(st, type)
+                                                                                st1 = Strings.Left(st, type)
                                                                                 ' These long pads make up for the numerator and
                                                                                 ' denominator removed here, since each later pass
                                                                                 ' still removes one character.
                                                                                 st = st.Remove(0, type + 1) + "                   　  "
                                                                                 type = st.IndexOf("#")
-                                                                                st2 = Left(st, type)
+                                                                                st2 = Strings.Left(st, type)
                                                                                 st = st.Remove(0, type) + "                    　 "
                                                                                 ww = ww + 2
                                                                                 ' A numerator of exactly "0" is drawn as a plain 0
@@ -624,13 +624,13 @@ Public Class Form6
                                                                                 ' one unit. Otherwise it is full-width: 28 px and
                                                                                 ' two units. The exception is °, which is two bytes
                                                                                 ' in Shift_JIS but drawn narrow, so it gets 12 px.
-                                                                                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + ww, yy)
-                                                                                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                                g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + ww, yy)
+                                                                                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                                                                                     ww = ww + 14
                                                                                     gyousu = gyousu + 1
                                                                                 Else
 
-                                                                                    If Left(st, 1) = "°" Then
+                                                                                    If Strings.Left(st, 1) = "°" Then
                                                                                         ww = ww + 28 - 16
                                                                                     Else
 
@@ -717,33 +717,33 @@ Public Class Form6
         Dim yy6 As Integer
         Dim yy8 As Integer
         For j = 1 To st.Length
-            If Left(st, 1) >= "a" And Left(st, j) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + ww, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, j) <= "z" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + ww, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     ww = ww + 15 + 7
                 Else
                     ww = ww + 15
                 End If
                 gyousu = gyousu + 1
             Else
-                If Left(st, 1) = "~" Then
+                If Strings.Left(st, 1) = "~" Then
                     g3.DrawString("3", fonttype2, Brushes.Black, xx + ww + 3, yy)
                     ww = ww + 12
                     gyousu = gyousu + 1
                 Else
-                    If Left(st, 1) = "¡" Then
+                    If Strings.Left(st, 1) = "¡" Then
                         g3.DrawString("4", fonttype2, Brushes.Black, xx + ww + 3, yy)
                         ww = ww + 12
                         gyousu = gyousu + 1
                     Else
-                        If Left(st, 1) = "Í" Then
+                        If Strings.Left(st, 1) = "Í" Then
                             g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                             g.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                             g3.DrawImage(img, xx + ww + 5, yy - 12, 50, 200)
                             ww = ww + 11
                             gyousu = gyousu + 1
                         Else
-                            If Left(st, 1) = "Ì" Then
+                            If Strings.Left(st, 1) = "Ì" Then
                                 g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                 g.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                                 g3.DrawImage(img, xx + ww + 3, yy - 12, 50, 200)
@@ -751,24 +751,24 @@ Public Class Form6
                                 gyousu = gyousu + 1
                             Else
 
-                                If Left(st, 1) = "Ú" Then
+                                If Strings.Left(st, 1) = "Ú" Then
                                     g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                     g.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                                     g3.DrawImage(img, xx + ww + 5, yy - 12, 50, 200)
                                     ww = ww + 11
                                     gyousu = gyousu + 1
                                 Else
-                                    If Left(st, 1) = "Ù" Then
+                                    If Strings.Left(st, 1) = "Ù" Then
                                         g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                         g.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                                         g3.DrawImage(img, xx + ww + 3, yy - 12, 50, 200)
                                         ww = ww + 14 - 5 + 3
                                         gyousu = gyousu + 1
                                     Else
-                                        If Left(st, 1) = "&" Then  'wurudasi
+                                        If Strings.Left(st, 1) = "&" Then  'wurudasi
                                             st = st.Remove(0, 1) + "   "
                                             type = st.IndexOf("&")
-                                            stdom1 = Left(st, type)
+                                            stdom1 = Strings.Left(st, type)
                                             stdom2 = ""
                                             For k = 1 To stdom1.Length + 2
                                                 stdom2 = stdom2 + " "
@@ -782,11 +782,11 @@ Public Class Form6
                                             g3.DrawLine(pen1b, xx + ww - stdom1.Length * 16, yy + 1, xx + ww, yy + 1)
 
                                         Else
-                                            If Left(st, 1) = "@" Then  '根号の文で外す ++
+                                            If Strings.Left(st, 1) = "@" Then  '根号の文で外す ++
                                                 st = st.Remove(0, 1) + "   "
 
                                                 type = st.IndexOf("@")
-                                                stdom1 = Left(st, type)
+                                                stdom1 = Strings.Left(st, type)
                                                 stdom2 = ""
                                                 For k = 1 To stdom1.Length + 2
                                                     stdom2 = stdom2 + " "
@@ -797,11 +797,11 @@ Public Class Form6
                                                 ww = ww + stdom1.Length * 16
                                                 gyousu = gyousu + stdom1.Length
                                             Else
-                                                If Left(st, 1) = "¢" Then  '根号だけ   g =　＋次の√を外す++
+                                                If Strings.Left(st, 1) = "¢" Then  '根号だけ   g =　＋次の√を外す++
                                                     st = st.Remove(0, 1) + "   "
 
                                                     type = st.IndexOf("¢")
-                                                    stdom1 = Left(st, type)
+                                                    stdom1 = Strings.Left(st, type)
                                                     stdom2 = ""
                                                     For k = 1 To stdom1.Length + 2
                                                         stdom2 = stdom2 + " "
@@ -814,37 +814,37 @@ Public Class Form6
                                                     g3.DrawArc(pen1b, ww - stdom1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                                                 Else
 
-                                                    If Left(st, 1) = "Æ" Then  'いれかえる場合
+                                                    If Strings.Left(st, 1) = "Æ" Then  'いれかえる場合
                                                         g3.DrawString("+", fonttype1, Brushes.Black, xx + ww + 3, yy - 2)
                                                         g3.DrawString("-", fonttype1, Brushes.Black, xx + ww + 3, yy + 8)
                                                         ww = ww + 17
                                                         gyousu = gyousu + 1
                                                     Else
 
-                                                        If Left(st, 1) = "^" Then
+                                                        If Strings.Left(st, 1) = "^" Then
                                                             g3.DrawString("2", fonttype2, Brushes.Black, xx + ww + 3, yy)
                                                             ww = ww + 12
                                                             gyousu = gyousu + 1
                                                         Else
-                                                            If Left(st, 1) = "Ò" Then  '2字 上つき
+                                                            If Strings.Left(st, 1) = "Ò" Then  '2字 上つき
                                                                 g3.DrawString("2", fonttype2, Brushes.Black, xx + ww + 3, yy - 12)
                                                                 ww = ww + 12
                                                                 gyousu = gyousu + 1
                                                             Else
-                                                                If Left(st, 1) = "Ó" Then  '3字    ３ 上つき
+                                                                If Strings.Left(st, 1) = "Ó" Then  '3字    ３ 上つき
                                                                     g3.DrawString("3", fonttype2, Brushes.Black, xx + ww + 3, yy - 12)
                                                                     ww = ww + 12
                                                                     gyousu = gyousu + 1
 
 
                                                                 Else
-                                                                    If Left(st, 1) = "#" Then 'tebiki
+                                                                    If Strings.Left(st, 1) = "#" Then 'tebiki
                                                                         st = st.Remove(0, 1) + "  "
                                                                         type = st.IndexOf("/")
-                                                                        st1 = Left(st, type)
+                                                                        st1 = Strings.Left(st, type)
                                                                         st = st.Remove(0, type + 1) + "                   　  "
                                                                         type = st.IndexOf("#")
-                                                                        st2 = Left(st, type)
+                                                                        st2 = Strings.Left(st, type)
                                                                         st = st.Remove(0, type) + "                    　 "
                                                                         ww = ww + 2
                                                                         If st1 = "0" Then
@@ -997,13 +997,13 @@ Public Class Form6
                                                                         End If
                                                                     Else
 
-                                                                        g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + ww, yy)
-                                                                        If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                        g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + ww, yy)
+                                                                        If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                                                                             ww = ww + 14
                                                                             gyousu = gyousu + 1
                                                                         Else
 
-                                                                            If Left(st, 1) = "°" Then
+                                                                            If Strings.Left(st, 1) = "°" Then
                                                                                 ww = ww + 28 - 16
                                                                             Else
 
