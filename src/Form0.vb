@@ -57,8 +57,8 @@ Public Class Form0
 
     ''' <summary>
     ''' Draws one marked-up line of problem text onto the print image through g, wrapping after su
-    ''' full-width characters. fonttype1 to fonttype3 must already be set before it is called, since
-    ''' every DrawString here uses them. An empty st draws nothing.
+    ''' full-width characters, in the font set fonttype1 to fonttype3 holds. An empty st draws
+    ''' nothing.
     ''' </summary>
     Sub gyou2(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer) '入力・問題文
         Dim img44 As New Bitmap(50, 100)
