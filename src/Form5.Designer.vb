@@ -52,8 +52,6 @@ Partial Class Form5
         Me.RadioButton1 = New System.Windows.Forms.RadioButton()
         Me.RadioButton2 = New System.Windows.Forms.RadioButton()
         Me.Button1 = New System.Windows.Forms.Button()
-        Me.Label1 = New System.Windows.Forms.Label()
-        Me.Label2 = New System.Windows.Forms.Label()
         Me.SuspendLayout()
         Me.ComboBox1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.ComboBox1.Location = New System.Drawing.Point(40, 40)
@@ -205,14 +203,6 @@ Partial Class Form5
         Me.ComboBox30.Name = "ComboBox30"
         Me.ComboBox30.Size = New System.Drawing.Size(80, 20)
         Me.ComboBox30.TabIndex = 29
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(12, 15)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Text = "１ 計算"
-        Me.Label2.AutoSize = True
-        Me.Label2.Location = New System.Drawing.Point(172, 15)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Text = "２ 方程式・比例式"
         Me.RadioButton1.AutoSize = True
         Me.RadioButton1.Checked = True
         Me.RadioButton1.Location = New System.Drawing.Point(310, 40)
@@ -271,8 +261,6 @@ Partial Class Form5
         Me.Controls.Add(Me.RadioButton1)
         Me.Controls.Add(Me.RadioButton2)
         Me.Controls.Add(Me.Button1)
-        Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.Label2)
         Me.Name = "Form5"
         Me.Text = "Form5"
         Me.ResumeLayout(False)
@@ -313,6 +301,4 @@ Partial Class Form5
     Friend WithEvents RadioButton1 As RadioButton
     Friend WithEvents RadioButton2 As RadioButton
     Friend WithEvents Button1 As Button
-    Friend WithEvents Label1 As Label
-    Friend WithEvents Label2 As Label
 End Class

@@ -5,11 +5,11 @@
 Public Class Form91
     Inherits Form11
 
-    Friend WithEvents Button9 As New Button With {.Name = "Button9", .Text = "選択印刷", .Location = New Point(828, 316), .Size = New Size(76, 26)}
-
     Public Sub New()
+        InitializeComponent()
+        ' Form11's controls are already scaled to the font when Button9 comes in; it follows them.
+        Button9.Scale(New SizeF(Button1.Width / 76.0F, Button1.Height / 26.0F))
         moji = "I"
-        Controls.Add(Button9)
     End Sub
 
     Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
