@@ -39,9 +39,10 @@ Public Class Form5
         For k = 1 To 30
             Dim code As String = Controls("ComboBox" & k).Text
             mondai(k) = "" : monkotas(k) = "" : za(k) = "" : za(k + 30) = ""
+            If code = "" Then Continue For
+            Dim f As Object = Tukuru(code)
             If code = "D7" Then
                 ' The pair goes where Form41.mon7 puts it.
-                Dim f As Object = Tukuru(code)
                 mondai(k) = f.dai1 + f.dai2
                 mondai(k + 30) = f.dai1
                 mondai(k + 60) = f.dai2
@@ -51,8 +52,7 @@ Public Class Form5
                 monkotas(k + 30) = f.kota2
                 monkota(k) = f.kota11
                 monkota(k + 30) = f.kota22
-            ElseIf code <> "" Then
-                Dim f As Object = Tukuru(code)
+            Else
                 mondai(k) = f.dai
                 monkotas(k) = f.kota
             End If
