@@ -119,6 +119,7 @@ Public Class Form41
         gg5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gg5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(imgg5, xx - 10, yy - 13, 30, bai)
+        gg5.Dispose() : imgg5.Dispose()
     End Sub
 
     ''' <summary>
@@ -130,6 +131,7 @@ Public Class Form41
         gg5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gg5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(imgg5, xx - 10, yy - 13, 30, bai)
+        gg5.Dispose() : imgg5.Dispose()
     End Sub
 
 
@@ -273,7 +275,7 @@ Public Class Form41
                         g.DrawString(stt, fnt, Brushes.Black, xx + bx + 3, yy)
                         bx = bx + stt.Length * 16
                         cx = cx + stt.Length
-                        g.DrawArc(pen1b, bx - stt.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                        g.DrawArc(pen1b, xx + bx - stt.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                     Else
                         If Strings.Left(st, 1) = "Æ" Then
                             ' Æ draws + above - as one plus-minus sign 17 px wide.
@@ -377,7 +379,7 @@ Public Class Form41
                                                             End If
                                                         End If
                                                     Next
-                                                    If stq.IndexOf("√") > 0 Then
+                                                    If stq.IndexOf("√") >= 0 Then
                                                         g.DrawLine(pen1b, s + max, yy - 11, s + max + 15 * ss - 7, yy - 11)
                                                     End If
                                                     For z As Integer = 0 To str.Length - 1
@@ -446,7 +448,7 @@ Public Class Form41
                                                                     bbx = bbx + 10
                                                                 Else
                                                                     If stq.Substring(y, 1) >= "a" And stq.Substring(y, 1) <= "z" Then
-                                                                        g.DrawString(stq.Substring(y, 1), fntcc, Brushes.Black, bbx, yy - 12 - 5)
+                                                                        g.DrawString(stq.Substring(y, 1), fntcc, Brushes.Black, bbx, yy - 12 - 5 + 2)
                                                                     Else
                                                                         g.DrawString(stq.Substring(y, 1), fnt, Brushes.Black, bbx, yy - 12)
                                                                     End If
@@ -559,6 +561,7 @@ nnn:
             End If
             st = st.Remove(0, 1)
         Next
+        gg12.Dispose() : imgg12.Dispose()
     End Sub
 
     ''' <summary>
@@ -665,7 +668,7 @@ nnn:
                                                     g3.DrawString(stt, fnt, Brushes.Black, xx + bx + 3, yy)
                                                     bx = bx + stt.Length * 16
                                                     cx = cx + stt.Length
-                                                    g3.DrawArc(pen1b, bx - stt.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                                                    g3.DrawArc(pen1b, xx + bx - stt.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                                                 Else
                                                     If Strings.Left(st, 1) = "Æ" Then
                                                         g3.DrawString("+", fnt, Brushes.Black, xx + bx + 3, yy - 2)
@@ -718,7 +721,7 @@ nnn:
                                                                                 rut = 0 : ruts = 0 : ruts2 = 0
                                                                                 For y As Integer = 0 To stq.Length - 1
                                                                                     If stq.Substring(y, 1) = "√" Then
-                                                                                        g3.DrawString("√", fnt, Brushes.Black, bbx, yy - 12)
+                                                                                        g3.DrawString("√", fnt, Brushes.Black, bbx + max, yy - 12)
                                                                                         rut = bbx + 15 + 5
                                                                                         bbx = bbx + 15 + 2
                                                                                         ru = 6
@@ -868,6 +871,7 @@ nnn:
             End If
             st = st.Remove(0, 1)
         Next
+        gg12.Dispose() : imgg12.Dispose()
     End Sub
 
     ''' <summary>
@@ -1634,7 +1638,8 @@ nnn:
             ' The constant part of the numerator is built first, and the k term is then put in
             ' front of it inside one #…# pair.
             If dd > 0 Then kota = "+" & dd.ToString
-            If dd <= 0 Then kota = dd.ToString
+            If dd < 0 Then kota = dd.ToString
+            If dd = 0 Then kota = ""
             If bb < 0 Then mis = "-" Else mis = ""
             Select Case (bb)
                 Case Is < -1

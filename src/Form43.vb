@@ -152,6 +152,7 @@ Public Class Form43
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose() : img.Dispose()
     End Sub
 
     ''' <summary>
@@ -163,6 +164,7 @@ Public Class Form43
         g1.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g1.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img1, xx - 10, yy - 13, 30, bai)
+        g1.Dispose() : img1.Dispose()
     End Sub
 
     ''' <summary>
@@ -305,7 +307,7 @@ Public Class Form43
                                                         g.DrawString(str, fonttype1, Brushes.Black, xx + px + 3, yy)
                                                         px += str.Length * 16
                                                         sj1 += str.Length
-                                                        g.DrawArc(pen1b, px - str.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                                                        g.DrawArc(pen1b, xx + px - str.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                                                     Else
                                                         ' Æ builds ± from a + raised 2 px and a - lowered 8
                                                         ' px at the same x.
@@ -412,10 +414,10 @@ Public Class Form43
                                                                                                 End If
                                                                                             End If
                                                                                         Next
-                                                                                        ' The overline is drawn only when √ is not the first
-                                                                                        ' numerator character. It runs 15 px for each
-                                                                                        ' character from the √ to the end, less 7.
-                                                                                        If hi.IndexOf("√") > 0 Then
+                                                                                        ' The overline is drawn whenever the numerator holds a
+                                                                                        ' √. It runs 15 px for each character from the √ to
+                                                                                        ' the end, less 7.
+                                                                                        If hi.IndexOf("√") >= 0 Then
                                                                                             g.DrawLine(pen1b, x0 + x3, yy - 11, x0 + x3 + 15 * jl - 7, yy - 11)
                                                                                         End If
                                                                                         For j As Integer = 0 To mi.Length - 1
@@ -487,7 +489,7 @@ Public Class Form43
                                                                                                         x2 += 10
                                                                                                     Else
                                                                                                         If hi.Substring(j, 1) >= "a" And hi.Substring(j, 1) <= "z" Then
-                                                                                                            g.DrawString(hi.Substring(j, 1), fonttype3, Brushes.Black, x2, yy - 12 - 5)
+                                                                                                            g.DrawString(hi.Substring(j, 1), fonttype3, Brushes.Black, x2, yy - 12 - 5 + 2)
                                                                                                         Else
                                                                                                             g.DrawString(hi.Substring(j, 1), fonttype1, Brushes.Black, x2, yy - 12)
                                                                                                         End If
@@ -615,6 +617,7 @@ Public Class Form43
             ' filled.
             st = st.Remove(0, 1)
         Next
+        g44.Dispose() : img44.Dispose()
     End Sub
 
     ''' <summary>
@@ -633,7 +636,7 @@ Public Class Form43
         Dim sj1 As Integer = 0
         For i As Integer = 1 To st.Length
 
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + px, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     px += 22
@@ -715,7 +718,7 @@ Public Class Form43
                                                 g3.DrawString(str, fonttype1, Brushes.Black, xx + px + 3, yy)
                                                 px += str.Length * 16
                                                 sj1 += str.Length
-                                                g3.DrawArc(pen1b, px - str.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                                                g3.DrawArc(pen1b, xx + px - str.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                                             Else
                                                 If Strings.Left(st, 1) = "Æ" Then   '+-
                                                     g3.DrawString("+", fonttype1, Brushes.Black, xx + px + 3, yy - 2)
@@ -767,7 +770,7 @@ Public Class Form43
                                                                                 kagi = 0
                                                                                 For j As Integer = 0 To hi.Length - 1
                                                                                     If hi.Substring(j, 1) = "√" Then 'hi
-                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, x2, yy - 12)
+                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, x2 + x3, yy - 12)
                                                                                         x4 = x2 + 15 + 5
                                                                                         x2 += 15 + 2
                                                                                         blk = 6
@@ -922,6 +925,7 @@ Public Class Form43
             End If
             st = st.Remove(0, 1)
         Next
+        g44.Dispose() : img44.Dispose()
     End Sub
 
     Private Sub PictureBox1_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseClick

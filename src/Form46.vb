@@ -145,6 +145,7 @@ Public Class Form46
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose() : img5.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but draws on the sheet through g.
@@ -155,6 +156,7 @@ Public Class Form46
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose() : img5.Dispose()
     End Sub
     ''' <summary>
     ''' Draws st on the sheet at xx, yy, taking one character or marker group from the front of st
@@ -276,7 +278,7 @@ Public Class Form46
                 c = c + ss1.Length
                 ' The arc sweeps from 185° through 270°, the upper half of a 24x10 ellipse, so it
                 ' sits as a cap over the digits.
-                g.DrawArc(pen1b, lt - (ss1.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + lt - (ss1.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Strings.Left(st, 1) = "Æ" Then      ''+-
                 g.DrawString("+", fonttype1, Brushes.Black, xx + lt + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + lt + 3, yy + 8)
@@ -357,7 +359,7 @@ Public Class Form46
                             End If
                         End If
                     Next
-                    If ss1.IndexOf("√") > 0 Then
+                    If ss1.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, k + p, yy - 11, k + p + (15 * m) - 7, yy - 11)
                     End If
 
@@ -414,7 +416,7 @@ Public Class Form46
                             g.DrawString("2", fonttype2, Brushes.Black, a + 4, yy - 12)
                             a = a + 10
                         ElseIf ss1.Substring(n, 1) >= "a" And ss1.Substring(n, 1) <= "z" Then
-                            g.DrawString(ss1.Substring(n, 1), fonttype3, Brushes.Black, a, yy - 12 - 5)
+                            g.DrawString(ss1.Substring(n, 1), fonttype3, Brushes.Black, a, yy - 12 - 5 + 2)
                             a = a + 14
                         Else
                             g.DrawString(ss1.Substring(n, 1), fonttype1, Brushes.Black, a, yy - 12)
@@ -502,6 +504,7 @@ Public Class Form46
             End If
             st = st.Remove(0, 1)
         Next
+        gys.Dispose() : imgys.Dispose()
     End Sub
     ''' <summary>
     ''' Uses the same markers as gyou2 but draws on g3. It has no Þ/Ý handling, and its denominators
@@ -518,7 +521,7 @@ Public Class Form46
         lt = 0
         c = 0
         For i = 1 To st.Length
-            If (Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z") Then
+            If (Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{") Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + lt, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     lt += 22
@@ -602,7 +605,7 @@ Public Class Form46
                 g3.DrawString(ss1, fonttype1, Brushes.Black, xx + lt + 3, yy)
                 lt = lt + ss1.Length * 16
                 c = c + ss1.Length
-                g3.DrawArc(pen1b, lt - (ss1.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + lt - (ss1.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Strings.Left(st, 1) = "Æ" Then      ''+-
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + lt + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + lt + 3, yy + 8)
@@ -650,7 +653,7 @@ Public Class Form46
                     q = 0
                     For n = 0 To ss1.Length - 1
                         If ss1.Substring(n, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, a, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, a + p, yy - 12)
                             s = a + 15 + 5
                             a = a + 15 + 2
                             r = 6
@@ -770,6 +773,7 @@ Public Class Form46
             End If
             st = st.Remove(0, 1)
         Next
+        gys.Dispose() : imgys.Dispose()
 
     End Sub
     Private Sub PictureBox1_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PictureBox1.MouseClick

@@ -150,6 +150,7 @@ ByVal iLength As Integer) As String
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose() : img5.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko but drawn onto img through g.
@@ -160,6 +161,7 @@ ByVal iLength As Integer) As String
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose() : img5.Dispose()
     End Sub
     Sub gyou2(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String,
                 ByVal su As Integer)
@@ -332,7 +334,7 @@ ByVal iLength As Integer) As String
                                                             g.DrawString(t, fonttype1, Brushes.Black, xx + x + 3, yy)
                                                             x = x + t.Length * 16
                                                             y = y + t.Length
-                                                            g.DrawArc(pen1b, x - t.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                                                            g.DrawArc(pen1b, xx + x - t.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
 
                                                         Else
                                                             ' Draws "+" with "-" 10 px below it as one stacked
@@ -441,7 +443,7 @@ ByVal iLength As Integer) As String
                                                                                                     End If
                                                                                                 End If
                                                                                             Next
-                                                                                            If moji.IndexOf("√") > 0 Then
+                                                                                            If moji.IndexOf("√") >= 0 Then
                                                                                                 g.DrawLine(pen1b, t12x + sx, yy - 11, t12x + sx + 15 * t12 - 7, yy - 11)
                                                                                             End If
                                                                                             ' Denominator characters sit on a 15 px grid
@@ -518,7 +520,7 @@ ByVal iLength As Integer) As String
                                                                                                             point3 = point3 + 10
                                                                                                         Else
                                                                                                             If moji.Substring(i3, 1) >= "a" And moji.Substring(i3, 1) <= "z" Then
-                                                                                                                g.DrawString(moji.Substring(i3, 1), fonttype3, Brushes.Black, point3, yy - 12 - 5)
+                                                                                                                g.DrawString(moji.Substring(i3, 1), fonttype3, Brushes.Black, point3, yy - 12 - 5 + 2)
                                                                                                             Else
                                                                                                                 g.DrawString(moji.Substring(i3, 1), fonttype1, Brushes.Black, point3, yy - 12)
                                                                                                             End If
@@ -647,6 +649,7 @@ ByVal iLength As Integer) As String
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose() : img5.Dispose()
 
     End Sub
     ''' <summary>
@@ -781,7 +784,7 @@ ByVal iLength As Integer) As String
                                                     g3.DrawString(t, fonttype1, Brushes.Black, xx + x + 3, yy)
                                                     x = x + t.Length * 16
                                                     y = y + t.Length
-                                                    g3.DrawArc(pen1b, x - t.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                                                    g3.DrawArc(pen1b, xx + x - t.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
 
                                                 Else
                                                     If Strings.Left(st, 1) = "Æ" Then
@@ -834,7 +837,7 @@ ByVal iLength As Integer) As String
                                                                                     ensan = 0
                                                                                     For i3 As Integer = 0 To moji.Length - 1
                                                                                         If moji.Substring(i3, 1) = "√" Then
-                                                                                            g3.DrawString("√", fonttype1, Brushes.Black, point3, yy - 12)
+                                                                                            g3.DrawString("√", fonttype1, Brushes.Black, point3 + sx, yy - 12)
                                                                                             t2y = point3 + 15 + 5
                                                                                             point3 = point3 + 15 + 2
                                                                                             t1x = 6
@@ -983,6 +986,7 @@ ByVal iLength As Integer) As String
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose() : img5.Dispose()
     End Sub
     ''' <summary>
     ''' Copies the preview canvas (610×908), not the full-resolution img. Passing True keeps the
@@ -1104,9 +1108,11 @@ ByVal iLength As Integer) As String
             End If
         Next
 
-        ' When monnum is 10, every problem is drawn a second time at its row position with its
-        ' answer appended, on top of what the first pass drew.
+        ' When monnum is 10, the rows of the first pass are blanked below the heading (row 1
+        ' starts at y = 81) and every problem is drawn again at its row position with its answer
+        ' appended.
         If monnum = 10 Then
+            g.FillRectangle(Brushes.White, 0, 81, img.Width, img.Height)
             For i = 1 To 30 Step 1
                 If i <= 15 Then
                     If i > 9 Then

@@ -143,6 +143,7 @@ Public Class Form6
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose() : img.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko but drawn onto the sheet. Me.g is needed because the local g shadows the
@@ -155,6 +156,7 @@ Public Class Form6
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         Me.g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose() : img.Dispose()
     End Sub
     '文字列長に応じて幅可変
     Public Sub gyou2(xx As Integer, yy As Integer, st As String, su As Integer)
@@ -329,7 +331,7 @@ Public Class Form6
                                                             g.DrawString(stdom1, fonttype1, Brushes.Black, xx + ww + 3, yy)
                                                             ww = ww + stdom1.Length * 16
                                                             gyousu = gyousu + stdom1.Length
-                                                            g.DrawArc(pen1b, ww - stdom1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                                                            g.DrawArc(pen1b, xx + ww - stdom1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                                                         Else
 
                                                             ' Æ stacks + above - in one 17 px cell.
@@ -453,9 +455,9 @@ Public Class Form6
                                                                                                 End If
 
                                                                                             Next yy1
-                                                                                            ' The overbar is drawn only when the first √ is not
-                                                                                            ' the numerator's first character.
-                                                                                            If st1.IndexOf("√") > 0 Then
+                                                                                            ' The overbar is drawn whenever the numerator holds a
+                                                                                            ' √.
+                                                                                            If st1.IndexOf("√") >= 0 Then
                                                                                                 g.DrawLine(pen1b, goukei + i, yy - 11, goukei + i + 15 * siz2 - 7, yy - 11)
                                                                                             End If
 
@@ -539,7 +541,7 @@ Public Class Form6
 
                                                                                                         Else
                                                                                                             If st1.Substring(yy1, 1) >= "a" And st1.Substring(yy1, 1) <= "z" Then
-                                                                                                                g.DrawString(st1.Substring(yy1, 1), fonttype3, Brushes.Black, yy5, yy - 12 - 5)
+                                                                                                                g.DrawString(st1.Substring(yy1, 1), fonttype3, Brushes.Black, yy5, yy - 12 - 5 + 2)
                                                                                                             Else
                                                                                                                 g.DrawString(st1.Substring(yy1, 1), fonttype1, Brushes.Black, yy5, yy - 12)
                                                                                                             End If
@@ -681,6 +683,7 @@ Public Class Form6
             End If
             st = st.Remove(0, 1)
         Next j
+        gimg.Dispose() : img.Dispose()
     End Sub
 
     ''' <summary>
@@ -717,7 +720,7 @@ Public Class Form6
         Dim yy6 As Integer
         Dim yy8 As Integer
         For j = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, j) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, j) < "{" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + ww, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     ww = ww + 15 + 7
@@ -811,7 +814,7 @@ Public Class Form6
                                                     g3.DrawString(stdom1, fonttype1, Brushes.Black, xx + ww + 3, yy)
                                                     ww = ww + stdom1.Length * 16
                                                     gyousu = gyousu + stdom1.Length
-                                                    g3.DrawArc(pen1b, ww - stdom1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                                                    g3.DrawArc(pen1b, xx + ww - stdom1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                                                 Else
 
                                                     If Strings.Left(st, 1) = "Æ" Then  'いれかえる場合
@@ -869,7 +872,7 @@ Public Class Form6
                                                                                     yy6 = 0
                                                                                     For yy1 = 0 To st1.Length - 1
                                                                                         If st1.Substring(yy1, 1) = "√" Then
-                                                                                            g3.DrawString("√", fonttype1, Brushes.Black, yy5, yy - 12)
+                                                                                            g3.DrawString("√", fonttype1, Brushes.Black, yy5 + i, yy - 12)
 
                                                                                             yy4 = yy5 + 15 + 5
                                                                                             yy5 = yy5 + 15 + 2
@@ -1044,6 +1047,7 @@ Public Class Form6
             End If
             st = st.Remove(0, 1)
         Next j
+        g.Dispose() : img.Dispose()
     End Sub
 
     'クリップボードにコピーする

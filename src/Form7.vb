@@ -217,6 +217,7 @@ Public Class Form7
         gc2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gc2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(gyou, xx - 10, yy - 13, 30, bai)
+        gc2.Dispose() : gyou.Dispose()
 
     End Sub
 
@@ -230,6 +231,7 @@ Public Class Form7
         gc2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gc2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(gyou, xx - 10, yy - 13, 30, bai)
+        gc2.Dispose() : gyou.Dispose()
 
     End Sub
 
@@ -411,7 +413,7 @@ Public Class Form7
                                                             g.DrawString(s2, fonttype1, Brushes.Black, xx + bung + 3, yy)
                                                             bung = bung + s2.Length * 16
                                                             bungc = bungc + s2.Length
-                                                            g.DrawArc(pen1b, bung - s2.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                                                            g.DrawArc(pen1b, xx + bung - s2.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                                                         Else
                                                             ' "+" above "-" forms a ±, 10 px apart vertically.
                                                             If Strings.Left(st, 1) = "Æ" Then
@@ -527,10 +529,10 @@ Public Class Form7
                                                                                             End If
                                                                                         Next
 
-                                                                                        ' The roof is drawn only when "√" is not the first
-                                                                                        ' numerator character. Its length is 15 px per
-                                                                                        ' counted character minus 7: wwc = 2 gives 23 px.
-                                                                                        If s2.IndexOf("√") > 0 Then
+                                                                                        ' The roof is drawn whenever the numerator holds a
+                                                                                        ' "√". Its length is 15 px per counted character
+                                                                                        ' minus 7: wwc = 2 gives 23 px.
+                                                                                        If s2.IndexOf("√") >= 0 Then
                                                                                             g.DrawLine(pen1b, wwx + bungd, yy - 11, wwx + bungd + 15 * wwc - 7, yy - 11)
                                                                                         End If
 
@@ -613,7 +615,7 @@ Public Class Form7
                                                                                                         px = px + 10
                                                                                                     Else
                                                                                                         If s2.Substring(s, 1) >= "a" And s2.Substring(s, 1) <= "z" Then
-                                                                                                            g.DrawString(s2.Substring(s, 1), fonttype3, Brushes.Black, px, yy - 12 - 5)
+                                                                                                            g.DrawString(s2.Substring(s, 1), fonttype3, Brushes.Black, px, yy - 12 - 5 + 2)
                                                                                                         Else
                                                                                                             g.DrawString(s2.Substring(s, 1), fonttype1, Brushes.Black, px, yy - 12)
                                                                                                         End If
@@ -745,6 +747,7 @@ Public Class Form7
             ' Consumes the character handled in this pass, or the closing marker of a token.
             st = st.Remove(0, 1)
         Next
+        gc1.Dispose() : pic1.Dispose()
 
 
     End Sub
@@ -782,8 +785,7 @@ Public Class Form7
         bungc = 0
         For i = 1 To st.Length
 
-            ' The letter test here ends at "z", where gyou2 uses "{".
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + bung, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     bung = bung + 22
@@ -871,7 +873,7 @@ Public Class Form7
                                                     g3.DrawString(s2, fonttype1, Brushes.Black, xx + bung + 3, yy)
                                                     bung = bung + s2.Length * 16
                                                     bungc = bungc + s2.Length
-                                                    g3.DrawArc(pen1b, bung - s2.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                                                    g3.DrawArc(pen1b, xx + bung - s2.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                                                 Else
                                                     If Strings.Left(st, 1) = "Æ" Then
                                                         g3.DrawString("+", fonttype1, Brushes.Black, xx + bung + 3, yy - 2)
@@ -926,7 +928,7 @@ Public Class Form7
                                                                                 rcut = 0
                                                                                 For s = 0 To s2.Length - 1
                                                                                     If s2.Substring(s, 1) = "√" Then
-                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, px, yy - 12)
+                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, px + bungd, yy - 12)
                                                                                         rstart = px + 15 + 5
                                                                                         px = px + 15 + 2
                                                                                         rooth = 6
@@ -1094,6 +1096,7 @@ Public Class Form7
             End If
             st = st.Remove(0, 1)
         Next
+        gc1.Dispose() : pic1.Dispose()
 
 
     End Sub
@@ -1332,9 +1335,11 @@ Public Class Form7
 
         Next k
 
-        ' This pass draws every row again as problem and answer on one line. img is not cleared
-        ' first, so it draws over the first pass. Its right column is labelled 16 to 30.
+        ' This pass draws every row again as problem and answer on one line, after blanking the
+        ' rows of the first pass below the headings (row 1 starts at y = 81). Its right column is
+        ' labelled 16 to 30.
         If monnum = 10 Then
+            g.FillRectangle(Brushes.White, 0, 81, img.Width, img.Height)
             For k = 1 To 30
 
                 If k <= 15 Then

@@ -136,6 +136,7 @@ Public Class Form96
         kg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         kg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(ima, xx - 10, yy - 13, 30, bai)
+        kg.Dispose() : ima.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko but draws on the page image g.
@@ -146,6 +147,7 @@ Public Class Form96
         kg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         kg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(ima, xx - 10, yy - 13, 30, bai)
+        kg.Dispose() : ima.Dispose()
     End Sub
     ''' <summary>
     ''' gyou2 draws st onto the page image g starting at (xx, yy), turning marker characters into
@@ -311,7 +313,7 @@ Public Class Form96
                 ' The √ glyph is rendered at 50x100 and stretched to 50x180, so it is tall enough
                 ' to cover a two-row fraction.
                 g.DrawImage(img5, xx + kk1 + 5, yy - 12, 50, 180)
-                g.FillRectangle(Brushes.White, xx + kk1 + 17, yy - 12, xx + kk1 + 25, yy)
+                g.FillRectangle(Brushes.White, xx + kk1 + 17, yy - 12, 8, 12)
                 kk1 = kk1 + 13
                 kk2 = kk2 + 1
                 bb = True
@@ -384,9 +386,8 @@ Public Class Form96
                             End If
                         End If
                     Next
-                    ' Here the bar is drawn only when the √ is not the first character, because
-                    ' IndexOf must be greater than 0.
-                    If st1.IndexOf("√") > 0 Then
+                    ' Here the bar is drawn whenever the numerator holds a √.
+                    If st1.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, xx1 + su1, yy - 11, xx1 + su1 + 15 * slx - 7, yy - 11)
                     End If
                     For j As Integer = 0 To st2.Length - 1
@@ -449,7 +450,7 @@ Public Class Form96
                             g.DrawString("2", fonttype2, Brushes.Black, zz1 + 4, yy - 12)
                             zz1 = zz1 + 10
                         ElseIf st1.Substring(j, 1) >= "a" And st1.Substring(j, 1) <= "z" Then
-                            g.DrawString(st1.Substring(j, 1), fonttype3, Brushes.Black, zz1, yy - 12 - 5)
+                            g.DrawString(st1.Substring(j, 1), fonttype3, Brushes.Black, zz1, yy - 12 - 5 + 2)
                             zz1 = zz1 + 14
                         Else
                             g.DrawString(st1.Substring(j, 1), fonttype1, Brushes.Black, zz1, yy - 12)
@@ -547,6 +548,7 @@ Public Class Form96
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose() : img5.Dispose()
     End Sub
     ''' <summary>
     ''' gyou23 follows the same marker rules as gyou2 but draws onto g3 (img3, 300x600). It has no
@@ -567,7 +569,7 @@ Public Class Form96
         kk1 = 0
         kk2 = 0
         For k As Integer = 1 To st.Length
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, k) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, k) < "{" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + kk1, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     kk1 = kk1 + 22
@@ -696,7 +698,7 @@ Public Class Form96
                     For j As Integer = 0 To st1.Length - 1
                         '√
                         If st1.Substring(j, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, zz1, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, zz1 + su1, yy - 12)
                             yy1 = zz1 + 15 + 5
                             zz1 = zz1 + 15 + 2
                             sitacnt = 6
@@ -818,6 +820,7 @@ Public Class Form96
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose() : img5.Dispose()
     End Sub
 
 

@@ -168,6 +168,7 @@ Public Class Form97
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose() : img5.Dispose()
 
     End Sub
     Sub gkakko(xx As Integer, yy As Integer, bai As Integer)
@@ -176,6 +177,7 @@ Public Class Form97
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose() : img5.Dispose()
 
     End Sub
     ''' <summary>
@@ -513,7 +515,7 @@ Public Class Form97
                                                                                                         End If
                                                                                                     End If
                                                                                                 Next
-                                                                                                If pstr.IndexOf("√") > 0 Then
+                                                                                                If pstr.IndexOf("√") >= 0 Then
 
                                                                                                     ' The overbar of the root runs from the start of the
                                                                                                     ' radicand for 15 px per counted character, less 7.
@@ -606,7 +608,7 @@ Public Class Form97
                                                                                                             Else
                                                                                                                 If pstr.Substring(m, 1) >= "a" And pstr.Substring(m, 1) <= "z" Then
 
-                                                                                                                    g.DrawString(pstr.Substring(m, 1), fonttype3, Brushes.Black, g10, yy - 12 - 5)
+                                                                                                                    g.DrawString(pstr.Substring(m, 1), fonttype3, Brushes.Black, g10, yy - 12 - 5 + 2)
                                                                                                                 Else
 
                                                                                                                     g.DrawString(pstr.Substring(m, 1), fonttype1, Brushes.Black, g10, yy - 12)
@@ -760,6 +762,7 @@ Public Class Form97
             st = st.Remove(0, 1)
 
         Next
+        g15.Dispose() : img15.Dispose()
 
     End Sub
     ''' <summary>
@@ -782,7 +785,7 @@ Public Class Form97
         ' The upper bound is evaluated once on entry, so padding or shortening st does not change
         ' the pass count.
         For i = 1 To st.Length
-            If (Strings.Left(st, 1) >= "a") And (Strings.Left(st, i) <= "z") Then
+            If (Strings.Left(st, 1) >= "a") And (Strings.Left(st, i) < "{") Then
 
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + b, (yy - 6) + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
@@ -931,7 +934,7 @@ Public Class Form97
                                                                                     n11 = 0
                                                                                     For m = 0 To pstr.Length - 1
                                                                                         If pstr.Substring(m, 1) = "√" Then
-                                                                                            g3.DrawString("√", fonttype1, Brushes.Black, g10, yy - 12)
+                                                                                            g3.DrawString("√", fonttype1, Brushes.Black, g10 + f, yy - 12)
                                                                                             l11 = g10 + 15 + 5
                                                                                             g10 = g10 + 15 + 2
                                                                                             k11 = 6
@@ -1096,6 +1099,7 @@ Public Class Form97
             st = st.Remove(0, 1)
 
         Next
+        g15.Dispose() : img15.Dispose()
 
     End Sub
     Private Sub PictureBox1_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseClick
@@ -1376,9 +1380,11 @@ MessageBoxButtons.YesNo, MessageBoxIcon.Information)
             Call gyou2(686, 121 * (it - 15) - 40, "(" & it.ToString & ")" & " " & mondai(it), 35)
             Call gyou2(686, 121 * (it - 15) - 40 + 50, "    " & monkotas(it), 35)
         Next
-        ' When monnum is 10, each problem line is drawn again at the same position with " =" and
-        ' the answer appended.
+        ' When monnum is 10, the rows of the first pass are blanked below the heading (row 1
+        ' starts at y = 81) and each problem line is drawn again at the same position with " ="
+        ' and the answer appended.
         If monnum = 10 Then
+            g.FillRectangle(Brushes.White, 0, 81, img.Width, img.Height)
             For it = 1 To 15
 
                 If it > 9 Then

@@ -260,8 +260,10 @@ Public Class JobTests
         Tojiru()
     End Sub
 
-    <Fact>
-    Sub EverySheet_PrintHandlerDrawsItsPageIntoTheMargins()
+    ''' <summary>
+    ''' Opens every sheet, each with a set: Form42/43, Form46/47, Form6/7 and Form96/97.
+    ''' </summary>
+    Sub SheetsHiraku()
         Tojiru()
         Forms.Form41.Show()
         Forms.Form41.Button3.PerformClick()
@@ -275,6 +277,11 @@ Public Class JobTests
         Forms.Form95.Show()
         Forms.Form95.ComboBox1.SelectedItem = "I1"
         Forms.Form95.Button1.PerformClick()
+    End Sub
+
+    <Fact>
+    Sub EverySheet_PrintHandlerDrawsItsPageIntoTheMargins()
+        SheetsHiraku()
         For Each sheet As Form In {Forms.Form42, Forms.Form43, Forms.Form46, Forms.Form47, Forms.Form6, Forms.Form7, Forms.Form96, Forms.Form97}
             Dim page As New Bitmap(850, 1100)
             Dim waku As New Rectangle(150, 150, 550, 800)
@@ -284,6 +291,47 @@ Public Class JobTests
             Assert.False(e.HasMorePages, sheet.Name)
             Assert.True(Sumi(page, waku) > 0, sheet.Name)
             Assert.Equal(Sumi(page, New Rectangle(0, 0, 850, 1100)), Sumi(page, waku))
+        Next
+        Tojiru()
+    End Sub
+
+    ''' <summary>
+    ''' A sheet's own field (its print image img, or the g that draws on it).
+    ''' </summary>
+    Function Bamen(Of T)(sheet As Form, namae As String) As T
+        Return sheet.GetType().GetField(namae, Hi Or BindingFlags.Public).GetValue(sheet)
+    End Function
+
+    <Fact>
+    Sub EverySheetRenderer_DrawsItsMarksOverTheirOwnText()
+        SheetsHiraku()
+        For Each sheet As Object In {Forms.Form41, Forms.Form42, Forms.Form43, Forms.Form46, Forms.Form47, Forms.Form6, Forms.Form7, Forms.Form96, Forms.Form97}
+            Dim img = Bamen(Of Bitmap)(sheet, "img")
+            Bamen(Of Graphics)(sheet, "g").Clear(Color.White)
+            ' the arc of ¢12¢ sits over the 12 in the right column, not at the image's left edge
+            sheet.gyou2(700, 100, "¢12¢", 35)
+            Assert.Equal(0, Sumi(img, New Rectangle(0, 90, 690, 60)))
+            ' a numerator that starts with √ gets its overline too
+            sheet.gyou2(700, 300, "#√2/345#", 35)
+            Assert.True(Sumi(img, New Rectangle(735, 300, 15, 3)) >= 15, sheet.Name)
+        Next
+        ' Form96's tall root blanks only the 8 x 12 notch beside it, not the text already drawn
+        Forms.Form96.gyou2(900, 400, "12345", 35)
+        Forms.Form96.gyou2(700, 300, "¶#2/3#", 35)
+        Assert.True(Sumi(Bamen(Of Bitmap)(Forms.Form96, "img"), New Rectangle(900, 400, 100, 40)) > 0)
+        Tojiru()
+    End Sub
+
+    <Fact>
+    Sub AnswerSheets_WithMonnum10_DrawEachProblemAndAnswerOnOneLine()
+        SheetsHiraku()
+        For Each kota As Object In {Forms.Form7, Forms.Form47, Forms.Form97}
+            kota.monnum = 10
+            GetType(Form).GetMethod("OnLoad", Hi).Invoke(kota, {EventArgs.Empty})
+            Dim img = Bamen(Of Bitmap)(kota, "img")
+            Assert.True(Sumi(img, New Rectangle(36, 81, 600, 40)) > 0, kota.Name)
+            ' the first pass's answer line under problem 1 is gone
+            Assert.Equal(0, Sumi(img, New Rectangle(36, 131, 600, 40)))
         Next
         Tojiru()
     End Sub

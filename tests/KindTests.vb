@@ -42,9 +42,9 @@ Public Class KindTests
     End Sub
 
     <Fact>
-    Sub TopicD_D5_D6_AnswersAgreeWithProblems()
+    Sub TopicD_D1_to_D6_AnswersAgreeWithProblems()
         For n = 1 To 300
-            For Each code In {"D5", "D6"}
+            For Each code In {"D1", "D2", "D3", "D4", "D5", "D6"}
                 Dim f = Tukuru(code)
                 Tadasii(code, f.dai, f.kota)
             Next
