@@ -155,7 +155,6 @@ Public Class Form41
         Dim stt As String
         Dim i As Integer
         Dim ja As Integer
-        Dim jb As Integer
         Dim s, ss As Integer
         ' The loop count is fixed at the starting length of st, and every pass drops exactly one
         ' character at the bottom of the loop. Tokens that use up more than one character append
@@ -579,7 +578,6 @@ nnn:
         Dim stt As String
         Dim i As Integer
         Dim ja As Integer
-        Dim jb As Integer
         For i = 1 To st.Length
             If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
                 g3.DrawString(Strings.Left(st, 1), fntcc, Brushes.Black, xx + bx, yy - 6 + 2)
@@ -882,7 +880,7 @@ nnn:
     Sub Sikimoji41() 'ax+by
         ' Inside this Sub, dai1 is a local Integer that hides the Public String field dai1, so the
         ' field is not changed here.
-        Dim a, b, c, aa, bb, dai1, kotax, dai1s, dai2s As Integer
+        Dim a, b, c, aa, bb, dai1, kotax As Integer
         Dim kouhotu As String = ""
         Dim dai1x, dai1y, dai2x, dai2y, kotax1, jan As String
         dai1x = "" : dai1y = "" : dai2x = "" : dai2y = ""
@@ -1013,7 +1011,7 @@ nnn:
     ''' (-1)·2·2)/6 = 1/3 and constant (2·3·2 + (-1)(-1)·1)/2 = 13/2, so kota = "#1/3#x+#13/2#".
     ''' </summary>
     Sub Sikimoji42() '#a/b#x + #a/b#
-        Dim a, b, c, d, e, f, aa, bb, cc, dd, ee, dai1, kotax, dai1s, dai2s As Integer
+        Dim a, b, c, d, e, f, aa, bb, cc, ee As Integer
         Dim minus As Boolean = False
         Dim minus1 As Boolean = False
         Dim minus2 As Boolean = False
@@ -1021,8 +1019,8 @@ nnn:
         Dim mis As String = ""
         Dim sgn As String = ""
         Dim dai1x, dai1y, dai2x, dai2y, kotax1, jan As String
-        Dim kyou, che, chin, kyous, ma As Integer
-        Dim yy, ixx As Integer
+        Dim kyou, chin As Integer
+        Dim yy As Integer
         dai1x = "" : dai1y = "" : dai2x = "" : dai2y = "" : kotax1 = "" : jan = ""
         aa = rnd.Next(0, 10)
         If aa >= 0 And aa <= 5 Then
@@ -2103,7 +2101,7 @@ nnn:
     ''' </summary>
     Sub mon1()
         Dim aa, bb, cc As Integer
-        Dim dai, kota, dai1, dai2 As String
+        Dim dai, kota, dai1 As String
         Dim sdo As Boolean
         monnum = 1
         g.FillRectangle(Brushes.White, 0, 0, 600, 600)
@@ -2149,7 +2147,7 @@ Sp:
 
     Sub mon2()
         Dim aa, bb, cc As Integer
-        Dim dai, kota, dai1, dai2 As String
+        Dim dai, kota, dai1 As String
         Dim sdo As Boolean
         monnum = 2
         g.FillRectangle(Brushes.White, 0, 0, 600, 600)
@@ -2190,7 +2188,7 @@ Sp:
 
     Sub mon3()
         Dim aa, bb, cc As Integer
-        Dim dai, kota, dai1, dai2 As String
+        Dim dai, kota, dai1 As String
         Dim sdo As Boolean
         monnum = 3
         g.FillRectangle(Brushes.White, 0, 0, 600, 600)
@@ -2231,7 +2229,7 @@ Sp:
 
     Sub mon4()
         Dim aa, bb, cc As Integer
-        Dim dai, kota, dai1, dai2 As String
+        Dim dai, kota, dai1 As String
         Dim sdo As Boolean
         monnum = 4
         g.FillRectangle(Brushes.White, 0, 0, 600, 600)
@@ -2272,7 +2270,7 @@ Sp:
 
     Sub mon5()
         Dim aa, bb, cc As Integer
-        Dim dai, kota, dai1, dai2 As String
+        Dim dai, kota, dai1 As String
         Dim sdo As Boolean
         monnum = 5
         g.FillRectangle(Brushes.White, 0, 0, 600, 600)
@@ -2313,7 +2311,7 @@ Sp:
 
     Sub mon6()
         Dim aa, bb, cc As Integer
-        Dim dai, kota, dai1, dai2 As String
+        Dim dai, kota, dai1 As String
         Dim sdo As Boolean
         monnum = 6
         g.FillRectangle(Brushes.White, 0, 0, 600, 600)
@@ -2359,7 +2357,7 @@ Sp:
     ''' two rows, and za holds the "+)" and "-)" labels. mondai is sized 120 so that index 90 fits.
     ''' </summary>
     Sub mon7()
-        Dim aa, bb, cc As Integer, dai, kota, dai1, dai2 As String, sdo As Boolean
+        Dim aa, bb, cc As Integer, dai, kota, dai1 As String, sdo As Boolean
         monnum = 7
         g.FillRectangle(Brushes.White, 0, 0, 600, 600)
         ' Only the left 230 px of the 300 px answer image is cleared here.
@@ -2423,7 +2421,7 @@ Sp:
 
     Sub mon77()
         Dim aa, bb, cc As Integer
-        Dim dai, kota, dai1, dai2 As String
+        Dim dai, kota, dai1 As String
         Dim sdo As Boolean
         monnum = 7
         g.FillRectangle(Brushes.White, 0, 0, 600, 600)
@@ -2529,7 +2527,6 @@ Sp:
     ''' </summary>
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
         g3.FillRectangle(Brushes.White, 0, 0, 230, 600)
-        Dim txt As String = ""
 
         Select Case (monnum)
             Case 0

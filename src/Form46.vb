@@ -167,7 +167,7 @@ Public Class Form46
         Dim imgys As New Bitmap(50, 100)
         Dim gys As Graphics = Graphics.FromImage(imgys)
         Dim lt, i, j, k, p, q, a, r, s, m, c, o, n As Integer
-        Dim ss1, ss2, ss3, ss4 As String
+        Dim ss1, ss2 As String
         Dim fp As Boolean = False
 
         ' Line pitch in px after a wrap.
@@ -514,8 +514,8 @@ Public Class Form46
 
         Dim imgys As New Bitmap(50, 100)
         Dim gys As Graphics = Graphics.FromImage(imgys)
-        Dim lt, i, j, k, p, q, a, r, s, m, c, o, n As Integer
-        Dim ss1, ss2, ss3, ss4 As String
+        Dim lt, i, j, p, q, a, r, s, m, c, o, n As Integer
+        Dim ss1, ss2 As String
         j = 40
         yy = 12 + yy
         lt = 0
