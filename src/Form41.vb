@@ -903,7 +903,7 @@ nnn:
         ' and the Select always matches. A coefficient of 1 is written as the letter alone and -1
         ' as "-" plus the letter.
         a = rnd.Next(1, 10)
-        If rnd.Next(0, 2) < 1 Then a = -1 * a Else a = a
+        If rnd.Next(0, 2) < 1 Then a = -1 * a
         Select Case (a)
             Case Is < -1
                 dai1x = a.ToString & kouhotu
@@ -915,14 +915,14 @@ nnn:
                 dai1x = a.ToString & kouhotu
         End Select
         b = rnd.Next(1, 10)
-        If rnd.Next(0, 2) < 1 Then b = -1 * b Else b = b
+        If rnd.Next(0, 2) < 1 Then b = -1 * b
         If b < 0 Then
             dai1y = b.ToString
         Else
             dai1y = "+" & b.ToString
         End If
         c = rnd.Next(1, 10)
-        If rnd.Next(0, 2) < 1 Then c = -1 * c Else c = c
+        If rnd.Next(0, 2) < 1 Then c = -1 * c
         Select Case (c)
             Case Is < -1
                 jan = c.ToString & kouhotu
@@ -993,8 +993,6 @@ nnn:
             Case 0
                 If kota = "" Then
                     kota = "0"
-                Else
-                    kota = kota
                 End If
             Case Is > 0
                 If kota = "" Then
@@ -1034,7 +1032,7 @@ nnn:
         ElseIf aa = 9 Then
             mis = "x^"
         End If
-        a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a Else a = a
+        a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a
         b = rnd.Next(1, 10)
         bb = a : cc = b
         yy = 1
@@ -1071,7 +1069,7 @@ nnn:
             minus = False
         End If
 
-        a = bb : b = cc : c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c Else c = c
+        a = bb : b = cc : c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c
 
         d = rnd.Next(1, 10)
         bb = c : cc = d
@@ -1100,7 +1098,7 @@ nnn:
             minus1 = False
         End If
         c = bb : d = cc
-        e = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then e = -1 * e Else e = e
+        e = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then e = -1 * e
 
         f = rnd.Next(1, 10)
         bb = e : cc = f
@@ -1129,7 +1127,7 @@ nnn:
         End If
 
         e = bb : f = cc
-        aa = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then aa = -1 * aa Else aa = aa
+        aa = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then aa = -1 * aa
 
         ee = rnd.Next(1, 10)
         bb = aa : cc = ee
@@ -1242,8 +1240,6 @@ nnn:
                 Case 0
                     If kota = "" Then
                         kota = "0"
-                    Else
-                        kota = kota
                     End If
                 Case Is > 0
                     If kota = "" Then
@@ -1262,8 +1258,6 @@ nnn:
                 Case 0
                     If kota = "" Then
                         kota = "0"
-                    Else
-                        kota = kota
                     End If
                 Case Is > 0
                     If kota = "" Then
@@ -1301,7 +1295,7 @@ nnn:
         End If
 
         Do
-            a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a Else a = a
+            a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a
             Select Case (a)
                 Case Is < -1
                     dai1x = a.ToString & kouhotu
@@ -1313,7 +1307,7 @@ nnn:
                     dai1x = a.ToString & kouhotu
             End Select
 
-            b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b Else b = b
+            b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b
             Select Case (b)
                 Case Is < -1
                     dai2x = b.ToString & kouhotu
@@ -1325,14 +1319,14 @@ nnn:
                     dai2x = b.ToString & kouhotu
             End Select
 
-            c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c Else c = c
+            c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c
             If c < 0 Then
                 dai1y = c.ToString
             Else
                 dai1y = "+" & c.ToString
             End If
 
-            d = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then d = -1 * d Else d = d
+            d = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then d = -1 * d
             If d < 0 Then
                 dai2y = d.ToString
             Else
@@ -1445,8 +1439,6 @@ nnn:
                     Case 0
                         If kota = "" Then
                             kota = "0"
-                        Else
-                            kota = kota
                         End If
                     Case Is > 0
                         If kota = "" Then
@@ -1463,8 +1455,6 @@ nnn:
                     Case 0
                         If kota = "" Then
                             kota = "0"
-                        Else
-                            kota = kota
                         End If
                     Case Is > 0
                         If kota = "" Then
@@ -1503,7 +1493,7 @@ nnn:
         End If
 
         Do
-            a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a Else a = a
+            a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a
             Select Case (a)
                 Case Is < -1
                     dai1x = a.ToString & kouhotu
@@ -1515,7 +1505,7 @@ nnn:
                     dai1x = a.ToString & kouhotu
             End Select
 
-            b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b Else b = b
+            b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b
             Select Case (b)
                 Case Is < -1
                     dai2x = b.ToString & kouhotu
@@ -1527,14 +1517,14 @@ nnn:
                     dai2x = b.ToString & kouhotu
             End Select
 
-            c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c Else c = c
+            c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c
             If c < 0 Then
                 dai1y = c.ToString
             Else
                 dai1y = "+" & c.ToString
             End If
 
-            d = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then d = -1 * d Else d = d
+            d = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then d = -1 * d
             If d < 0 Then
                 dai2y = d.ToString
             Else
@@ -1680,7 +1670,7 @@ nnn:
             ElseIf aa = 9 Then
                 kouhotu = "x^"
             End If
-            a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a Else a = a
+            a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a
         Select Case (a)
             Case Is < -1
                 dai1x = a.ToString & kouhotu
@@ -1691,7 +1681,7 @@ nnn:
             Case Is > 1
                 dai1x = a.ToString & kouhotu
         End Select
-            b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b Else b = b
+            b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b
         Select Case (b)
             Case Is < -1
                 dai2x = b.ToString & kouhotu
@@ -1703,13 +1693,13 @@ nnn:
                 dai2x = b.ToString & kouhotu
         End Select
 
-            c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c Else c = c
+            c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c
             If c < 0 Then
                 dai1y = c.ToString
             Else
                 dai1y = "+" & c.ToString
             End If
-            d = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then d = -1 * d Else d = d
+            d = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then d = -1 * d
             If d < 0 Then
                 dai2y = d.ToString
             Else
@@ -1774,7 +1764,7 @@ nnn:
             ElseIf aa = 9 Then
                 kouhotu = "x^"
             End If
-            a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a Else a = a
+            a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a
         Select Case (a)
             Case Is < -1
                 dai1x = a.ToString & kouhotu
@@ -1785,7 +1775,7 @@ nnn:
             Case Is > 1
                 dai1x = a.ToString & kouhotu
         End Select
-            b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b Else b = b
+            b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b
         Select Case (b)
             Case Is < -1
                 dai2x = b.ToString & kouhotu
@@ -1797,13 +1787,13 @@ nnn:
                 dai2x = b.ToString & kouhotu
         End Select
 
-            c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c Else c = c
+            c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c
             If c < 0 Then
                 dai1y = c.ToString
             Else
                 dai1y = "+" & c.ToString
             End If
-            d = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then d = -1 * d Else d = d
+            d = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then d = -1 * d
             If d < 0 Then
                 dai2y = d.ToString
             Else
@@ -1869,7 +1859,7 @@ nnn:
         ElseIf aa = 9 Then
             kouhotu = "b"
         End If
-        a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a Else a = a
+        a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a
         Select Case (a)
             Case Is < -1
                 dai1x = a.ToString & kouhotu
@@ -1880,7 +1870,7 @@ nnn:
             Case Is > 1
                 dai1x = a.ToString & kouhotu
         End Select
-        b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b Else b = b
+        b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b
         ' A first constant of +1 is turned into -1, so b is never +1.
         If b = 1 Then b = -1
         If b < 0 Then
@@ -1889,7 +1879,7 @@ nnn:
             dai1y = "+" & b.ToString
         End If
 
-        c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c Else c = c
+        c = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then c = -1 * c
         Select Case (c)
             Case Is < -1
                 dai2x = c.ToString & kouhotu
@@ -1921,16 +1911,12 @@ nnn:
                 dai1x = "  " + dai1x
             Case 3
                 dai1x = " " + dai1x
-            Case 4
-                dai1x = dai1x
         End Select
         ' A signed single digit is 2 characters, so one leading space fills the 3-character
         ' constant column.
         Select Case (dai1y.Length)
             Case 2
                 dai1y = " " + dai1y
-            Case 3
-                dai1y = dai1y
         End Select
         dai1 = dai1x + dai1y
 
@@ -1941,14 +1927,10 @@ nnn:
                 dai2x = "  " + dai2x
             Case 3
                 dai2x = " " + dai2x
-            Case 4
-                dai2x = dai2x
         End Select
         Select Case (dai2y.Length)
             Case 2
                 dai2y = " " + dai2y
-            Case 3
-                dai2y = dai2y
         End Select
         dai2 = dai2x + dai2y
 
@@ -1998,8 +1980,6 @@ nnn:
                             yoko = "  " + yoko
                         Case 2
                             yoko = " " + yoko
-                        Case 3
-                            yoko = yoko
                     End Select
                 End If
             Case 1
@@ -2017,8 +1997,6 @@ nnn:
                 dai3 = "  " + dai3
             Case 3
                 dai3 = " " + dai3
-            Case 4
-                dai3 = dai3
         End Select
         kota11 = dai3 + yoko
 
@@ -2068,8 +2046,6 @@ nnn:
                             yoko = "  " + yoko
                         Case 2
                             yoko = " " + yoko
-                        Case 3
-                            yoko = yoko
                     End Select
                 End If
             Case 1
@@ -2086,8 +2062,6 @@ nnn:
                 dai3 = "  " + dai3
             Case 3
                 dai3 = " " + dai3
-            Case 4
-                dai3 = dai3
         End Select
         kota22 = dai3 + yoko
     End Sub

@@ -541,7 +541,6 @@ Public Class Form96
                     st = st + " "
                     st = st.Remove(0, 1)
                 End If
-                kk1 = kk1
                 kk2 = 0
                 yy = yy + kikaeri
                 kk1 = 0
@@ -813,7 +812,6 @@ Public Class Form96
                     st = st + " "
                     st = st.Remove(0, 1)
                 End If
-                kk1 = kk1
                 kk2 = 0
                 yy = yy + kikaeri
                 kk1 = 0
