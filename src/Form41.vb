@@ -1159,24 +1159,24 @@ nnn:
         kyou = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then kyou = -1 * kyou
         Select Case (kyou)
             Case Is < -1
-                jan = kyou.ToString & ""
+                jan = kyou.ToString
             Case -1
                 jan = "-"
             Case 1
                 jan = ""
             Case Is > 1
-                jan = kyou.ToString & ""
+                jan = kyou.ToString
         End Select
         chin = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then chin = -1 * chin
         Select Case (chin)
             Case Is < -1
-                kotax1 = chin.ToString & ""
+                kotax1 = chin.ToString
             Case -1
                 kotax1 = "-"
             Case 1
                 kotax1 = "+"
             Case Is > 1
-                kotax1 = "+" & chin.ToString & ""
+                kotax1 = "+" & chin.ToString
         End Select
 
         ' Plain parentheses are used only when both terms in the bracket are whole. Any fraction

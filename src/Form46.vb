@@ -244,7 +244,7 @@ Public Class Form46
                 st = st.Remove(0, a)
                 st = st & ss2
                 g.DrawString("√", fonttype1, Brushes.Black, xx + lt + 3, yy)
-                g.DrawString("" & ss1 & "", fonttype1, Brushes.Black, xx + lt + 3 + 19, yy)
+                g.DrawString(ss1, fonttype1, Brushes.Black, xx + lt + 3 + 19, yy)
                 lt = lt + ss1.Length * 16 + 24
                 c = c + ss1.Length + 1
                 g.DrawLine(pen1b, xx + lt - (ss1.Length * 16), yy + 1, xx + lt, yy + 1)
@@ -573,7 +573,7 @@ Public Class Form46
                 st = st.Remove(0, a)
                 st = st & ss2
                 g3.DrawString("√", fonttype1, Brushes.Black, xx + lt + 3, yy)
-                g3.DrawString("" & ss1 & "", fonttype1, Brushes.Black, xx + lt + 3 + 19, yy)
+                g3.DrawString(ss1, fonttype1, Brushes.Black, xx + lt + 3 + 19, yy)
                 lt = lt + ss1.Length * 16 + 24
                 c = c + ss1.Length + 1
                 g3.DrawLine(pen1b, xx + lt - (ss1.Length * 16), yy + 1, xx + lt, yy + 1)

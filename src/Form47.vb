@@ -1048,7 +1048,7 @@ ByVal iLength As Integer) As String
 
         ' Row i starts at y = 121 * i - 40, which is 81 for problem 1 and 1775 for problem 15.
         ' Problems 16 to 30 reuse rows 1 to 15 in the right-hand column at x = 686.
-        For i = 1 To 30 Step 1
+        For i = 1 To 30
             ' When both za(i) and za(i + 30) are empty, the row shows mondai(i), with "    =" and
             ' monkotas(i) 50 px below it. Otherwise the row holds two side-by-side blocks. Both
             ' blocks draw mondai(i + 30) with mondai(i + 60) 25 px lower and a 160 px rule. The
@@ -1113,7 +1113,7 @@ ByVal iLength As Integer) As String
         ' appended.
         If monnum = 10 Then
             g.FillRectangle(Brushes.White, 0, 81, img.Width, img.Height)
-            For i = 1 To 30 Step 1
+            For i = 1 To 30
                 If i <= 15 Then
                     If i > 9 Then
                         gyou2(36, 121 * i - 40, "(" & i.ToString & ") " & mondai(i) & " =" & monkotas(i), 35)
