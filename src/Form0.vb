@@ -1,8 +1,8 @@
 ''' <summary>
-''' The one shared drawing base of the new forms: a copy of Form43's renderer (kakko, gkakko,
-''' gyou2, gyou23, LenB) with the fonts it uses. gyou2 and gkakko draw on img through g, gyou23
-''' and kakko on img3 through g3; canvas is the reduced preview. fonttype1 to fonttype3 hold the
-''' regular set until a sheet picks the bold one.
+''' The shared drawing base of the forms that inherit it: a copy of Form43's renderer (kakko,
+''' gkakko, gyou2, gyou23, LenB) with the fonts it uses. gyou2 and gkakko draw on img through g,
+''' gyou23 and kakko on img3 through g3; canvas is the reduced preview. fonttype1 to fonttype3 hold
+''' the regular set until a sheet picks the bold one.
 ''' </summary>
 Public Class Form0
     Inherits Form

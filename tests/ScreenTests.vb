@@ -2,9 +2,9 @@ Imports System.Reflection
 Imports Microsoft.VisualBasic.ApplicationServices
 
 ''' <summary>
-''' One test a job, run through the program's own default instances and buttons.
+''' What a user does on each screen, run through the program's own default instances and buttons.
 ''' </summary>
-Public Class JobTests
+Public Class ScreenTests
     Const Nasi As String = "MessageBoxForm:エラー:問題が選ばれていません。"
     Const Hi As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
